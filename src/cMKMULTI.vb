@@ -277,7 +277,7 @@ Partial Public Class cMKMULTI
         KopiereBild(0, 0, mSchirmBreite, mSchirmHöhe, -V + 360, H, 360, 180, TheSurface)
     End Sub
 
-    Public Sub LeseSprite(ByVal DateiName As String, ByVal TheTextur As Texture, ByVal BreiteTextur As Integer, ByVal HöheTextur As Integer, ByVal Modus As Boolean)
+    Public Sub LeseSprite(ByVal DateiName As String, ByRef TheTextur As Texture, ByVal BreiteTextur As Integer, ByVal HöheTextur As Integer, ByVal Modus As Boolean)
         On Error Resume Next
         If Modus = False Then
             TheTextur = TextureLoader.FromFile(MYDEVICE, DateiName)

@@ -95,6 +95,9 @@ Public Module mModul
     ROTATE_X = 0
     ROTATE_Y = 1
     ROTATE_Z = 2
+    X = ROTATE_X
+    Y = ROTATE_Y
+    Z = ROTATE_Z
   End Enum
 #End Region
 
