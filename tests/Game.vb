@@ -1,3 +1,6 @@
+' The forms share one message loop and the library's shared state, so tests run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Starts the library as a game does: from the folder that holds UserDefault.dll, its .bin and the
 ''' art, with the about dialog closed through its button once it shows.
