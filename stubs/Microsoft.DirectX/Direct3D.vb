@@ -261,24 +261,25 @@ Namespace Microsoft.DirectX.Direct3D
     End Sub
 
     Public Sub DrawPrimitives(ByVal type As PrimitiveType, ByVal startVertex As Integer, ByVal primitiveCount As Integer)
-      Dim D As New DrawCall
-      D.Vertices = CType(Stream.Lock(0, LockFlags.ReadOnly).Clone(), Array)
-      D.StartVertex = startVertex
+      Dim D As DrawCall = Record(startVertex)
       D.PrimitiveCount = primitiveCount
-      D.Texture = Textures(0)
-      D.Material = Material
-      D.World = Transform.World
-      Draws.Add(D)
+      D.Vertices = CType(Stream.Lock(0, LockFlags.ReadOnly).Clone(), Array)
     End Sub
 
+    ''' <summary>A mesh subset drawn; its number stands in StartVertex.</summary>
     Friend Sub DrawSubset(ByVal subset As Integer)
+      Record(subset)
+    End Sub
+
+    Private Function Record(ByVal start As Integer) As DrawCall
       Dim D As New DrawCall
-      D.StartVertex = subset
+      D.StartVertex = start
       D.Texture = Textures(0)
       D.Material = Material
       D.World = Transform.World
       Draws.Add(D)
-    End Sub
+      Return D
+    End Function
 
     Public Sub Clear(ByVal flags As ClearFlags, ByVal color As Color, ByVal zdepth As Single, ByVal stencil As Integer)
       Using G As Graphics = Graphics.FromImage(BackBuffer.Image)
