@@ -61,10 +61,7 @@ static int vk_keysyms(int vk, KeySym ks[2])
     if (vk >= 'A' && vk <= 'Z') { ks[0] = XK_a + (vk - 'A'); return 1; }
     if (vk >= '0' && vk <= '9') { ks[0] = XK_0 + (vk - '0'); return 1; }
     if (vk >= 0x60 && vk <= 0x69) { ks[0] = kp[vk - 0x60][0]; ks[1] = kp[vk - 0x60][1]; return 2; }
-    if (vk >= 0x70 && vk <= 0x7B) { ks[0] = XK_F1 + (vk - 0x70); return 1; }
     switch (vk) {
-    case 0x08: ks[0] = XK_BackSpace; return 1;
-    case 0x09: ks[0] = XK_Tab; return 1;
     case 0x0D: ks[0] = XK_Return; ks[1] = XK_KP_Enter; return 2;
     case 0x10: ks[0] = XK_Shift_L; ks[1] = XK_Shift_R; return 2;
     case 0x11: ks[0] = XK_Control_L; ks[1] = XK_Control_R; return 2;
@@ -73,20 +70,10 @@ static int vk_keysyms(int vk, KeySym ks[2])
     case 0x20: ks[0] = XK_space; return 1;
     case 0x21: ks[0] = XK_Prior; return 1;
     case 0x22: ks[0] = XK_Next; return 1;
-    case 0x23: ks[0] = XK_End; return 1;
-    case 0x24: ks[0] = XK_Home; return 1;
     case 0x25: ks[0] = XK_Left; return 1;
     case 0x26: ks[0] = XK_Up; return 1;
     case 0x27: ks[0] = XK_Right; return 1;
     case 0x28: ks[0] = XK_Down; return 1;
-    case 0x2D: ks[0] = XK_Insert; return 1;
-    case 0x2E: ks[0] = XK_Delete; return 1;
-    case 0xA0: ks[0] = XK_Shift_L; return 1;
-    case 0xA1: ks[0] = XK_Shift_R; return 1;
-    case 0xA2: ks[0] = XK_Control_L; return 1;
-    case 0xA3: ks[0] = XK_Control_R; return 1;
-    case 0xA4: ks[0] = XK_Alt_L; return 1;
-    case 0xA5: ks[0] = XK_Alt_R; return 1;
     }
     return 0;
 }
@@ -331,29 +318,23 @@ static int mci(char **w, int n, char *ret, unsigned int retlen)
         strcpy(d->alias, alias);
         return 0;
     }
-    if (!strcasecmp(cmd, "close") && !strcasecmp(w[1], "all")) {
-        memset(devices, 0, sizeof devices);
-        return 0;
-    }
     struct device *d = find_device(w[1]);
     if (!d) return MCIERR_INVALID_DEVICE_NAME;
     if (!strcasecmp(cmd, "close")) {
         d->used = 0;
     } else if (!strcasecmp(cmd, "set")) {
         if (n >= 5 && !strcasecmp(w[2], "time") && !strcasecmp(w[3], "format"))
-            return (!strcasecmp(w[4], "milliseconds") || !strcasecmp(w[4], "ms"))
-                   ? 0 : MCIERR_BAD_TIME_FORMAT;
+            return !strcasecmp(w[4], "milliseconds") ? 0 : MCIERR_BAD_TIME_FORMAT;
         return MCIERR_UNRECOGNIZED_KEYWORD;
     } else if (!strcasecmp(cmd, "seek")) {
         if (n < 4 || strcasecmp(w[2], "to")) return MCIERR_MISSING_PARAMETER;
-        long p = !strcasecmp(w[3], "start") ? 0 : !strcasecmp(w[3], "end") ? d->length
-                 : strtol(w[3], NULL, 10);
+        long p = strtol(w[3], NULL, 10);
         d->playing = 0;
         d->pos = p < 0 ? 0 : p > d->length ? d->length : p;
-    } else if (!strcasecmp(cmd, "play") || !strcasecmp(cmd, "resume")) {
+    } else if (!strcasecmp(cmd, "play")) {
         if (!d->playing) { d->playing = 1; d->started = now_ms(); }
         dev_position(d);
-    } else if (!strcasecmp(cmd, "stop") || !strcasecmp(cmd, "pause")) {
+    } else if (!strcasecmp(cmd, "stop")) {
         d->pos = dev_position(d);
         d->playing = 0;
     } else if (!strcasecmp(cmd, "status")) {
@@ -362,7 +343,6 @@ static int mci(char **w, int n, char *ret, unsigned int retlen)
         long p = dev_position(d);
         if (!strcasecmp(w[2], "position")) snprintf(out, sizeof out, "%ld", p);
         else if (!strcasecmp(w[2], "length")) snprintf(out, sizeof out, "%ld", d->length);
-        else if (!strcasecmp(w[2], "mode")) strcpy(out, d->playing ? "playing" : "stopped");
         else return MCIERR_UNRECOGNIZED_KEYWORD;
         if (ret && retlen) snprintf(ret, retlen, "%s", out);
     } else {
@@ -378,12 +358,8 @@ int mciSendStringA(const char *command, char *ret, unsigned int retlen, int hwnd
     (void)hwndCallback;
     if (!copy) return MCIERR_UNRECOGNIZED_COMMAND;
     int n = split(copy, w, 16), err;
-    /* "wait" and "notify" ask for blocking or a callback window; both are dropped here. */
-    int m = 0;
-    for (int i = 0; i < n; i++)
-        if (i == 0 || (strcasecmp(w[i], "wait") && strcasecmp(w[i], "notify"))) w[m++] = w[i];
     pthread_mutex_lock(&lock);
-    err = n < 0 ? MCIERR_NO_CLOSING_QUOTE : mci(w, m, ret, retlen);
+    err = n < 0 ? MCIERR_NO_CLOSING_QUOTE : mci(w, n, ret, retlen);
     pthread_mutex_unlock(&lock);
     free(copy);
     return err;
