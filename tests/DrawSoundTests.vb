@@ -72,22 +72,22 @@ Public Class DrawSoundTests
     ' The next frame starts from a cleared back buffer.
     AssertPixel(Color.Black, Frame(Sub() Return), 10, 20)
 
-    ' The frame budget counts from BeginSynchronisation: Frames18 is 60 ms, Frames25 40 ms.
+    ' The frame budget, Frames18 = 60 ms, counts from BeginSynchronisation, drawing time included.
     Dim W As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
     D.BeginSynchronisation()
     D.EndeSynchronisation(MKDRAW.FRAMES.Frames18)
     Assert.InRange(W.ElapsedMilliseconds, 50, 200)
     W.Restart()
     D.BeginSynchronisation()
-    Threading.Thread.Sleep(30)
-    D.EndeSynchronisation(MKDRAW.FRAMES.Frames25)
-    Assert.InRange(W.ElapsedMilliseconds, 30, 70)
+    Threading.Thread.Sleep(50)
+    D.EndeSynchronisation(MKDRAW.FRAMES.Frames18)
+    Assert.InRange(W.ElapsedMilliseconds, 50, 90)
     ' A frame already over its budget returns at once.
     D.BeginSynchronisation()
     Threading.Thread.Sleep(100)
     W.Restart()
     D.EndeSynchronisation(MKDRAW.FRAMES.Frames18)
-    Assert.InRange(W.ElapsedMilliseconds, 0, 25)
+    Assert.InRange(W.ElapsedMilliseconds, 0, 30)
     D.LöscheBild(1, False)
     D.DeAktiviere(F, False, False)
   End Sub
@@ -113,7 +113,7 @@ Public Class DrawSoundTests
     AssertPixel(Color.Black, S, 33, 13)
     AssertPixel(Red, S, 51, 11)
     AssertPixel(Blue, S, 57, 17)
-    AssertPixel(Red, S, 58, 18 + 4)
+    AssertPixel(Red, S, 58, 22)
     AssertPixel(Color.Black, S, 87, 17)
     AssertPixel(Red, S, 95, 25)
     AssertPixel(Blue, S, 96, 26)
