@@ -119,7 +119,7 @@ Partial Public Class cMKMULTI
   ''' primitiveCount &lt;= startCount, nothing is copied. StartVertex and the locked array both need
   ''' at least primitiveCount entries.
   ''' </summary>
-  Private Sub ÜbergabeDrawPrimitive(ByVal StartVertex() As D3DVERTEX, ByVal startCount As Integer, ByVal primitiveCount As Integer, ByVal BufferNummer As Byte)
+  Public Sub ÜbergabeDrawPrimitive(ByVal StartVertex() As D3DVERTEX, ByVal startCount As Integer, ByVal primitiveCount As Integer, ByVal BufferNummer As Byte)
     Dim i As Integer, BufferOut() As CustomVertex.PositionNormalTextured
     BufferOut = VertexBuffer(BufferNummer).Lock(0, LockFlags.None)
     For i = startCount To primitiveCount - 1
