@@ -642,8 +642,8 @@ Partial Public Class cMKMULTI
                 KopiereSprite(FontBuffer, X, Y, FontRect.X, FontRect.Y, FontRect.Width, FontRect.Height, 0)
             Case "-"
                 Dim FontRect As Rectangle
-                FontRect.X = XFontHohl(12)
-                FontRect.Y = YFontHohl(12)
+                FontRect.X = XFontHohl(39)
+                FontRect.Y = YFontHohl(39)
                 FontRect.Width = FontBreite
                 FontRect.Height = FontHöhe
                 KopiereSprite(FontBuffer, X, Y, FontRect.X, FontRect.Y, FontRect.Width, FontRect.Height, 0)
@@ -701,7 +701,7 @@ Partial Public Class cMKMULTI
         L.Z = U.Z - V.Z
         Dim LL As Single
         LL = L.X * L.X + L.Y * L.Y + L.Z * L.Z
-        If LL <= R Then
+        If LL <= R * R Then
             KugelCollision = True
         Else
             KugelCollision = False
