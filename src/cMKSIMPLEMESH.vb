@@ -26,7 +26,7 @@ Public Class cMKSIMPLEMESH
         '   Meshobjekt mit einer Textur
         '
         ObjectMesh = Mesh.FromFile(DateiName, MeshFlags.Managed, TheDevice, ObjectExtendedMaterial)
-        ReDim ObjectMaterial(ObjectExtendedMaterial.Length)
+        ReDim ObjectMaterial(ObjectExtendedMaterial.Length - 1)
         For i = 0 To (ObjectExtendedMaterial.Length - 1)
             ObjectMaterial(i) = ObjectExtendedMaterial(i).Material3D
             ' Material is a structure, so this changes only the copy in ObjectMaterial. Every
