@@ -701,7 +701,7 @@ Public Class cUserDefault
 							BauteilX1(MaximalBox) = Ras1 + 1 - ColDicke
 							BauteilY1(MaximalBox) = Ras2 - ColDicke
 							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + ColDicke
+							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
 							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
 							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
