@@ -808,7 +808,7 @@ Public Class cUserDefault
 	Public Function LevColCheck(ByVal X As Single, ByVal Y As Single, ByVal Z As Single) As Boolean
 		Dim MyCount As Integer
 		LevColCheck = False
-		For MyCount = 0 To MaximalBox
+		For MyCount = 0 To MaximalBox - 1
 			If Not (MaximalBox = 0) Then
 				If X >= BauteilX1(MyCount) Then
 					If Y >= BauteilY1(MyCount) Then
