@@ -701,7 +701,7 @@ Public Class cUserDefault
 							BauteilX1(MaximalBox) = Ras1 + 1 - ColDicke
 							BauteilY1(MaximalBox) = Ras2 - ColDicke
 							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + ColDicke
+							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
 							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
 							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
@@ -808,7 +808,7 @@ Public Class cUserDefault
 	Public Function LevColCheck(ByVal X As Single, ByVal Y As Single, ByVal Z As Single) As Boolean
 		Dim MyCount As Integer
 		LevColCheck = False
-		For MyCount = 0 To MaximalBox
+		For MyCount = 0 To MaximalBox - 1
 			If Not (MaximalBox = 0) Then
 				If X >= BauteilX1(MyCount) Then
 					If Y >= BauteilY1(MyCount) Then
