@@ -2,7 +2,6 @@
 ' System.Drawing: a surface holds a 32-bit bitmap, blits copy its pixels (skipping the colour-key
 ' colour when asked), and Flip shows the back buffer in the cooperative form.
 Imports System.Drawing.Imaging
-Imports System.IO
 Imports System.Runtime.InteropServices
 Imports System.Windows.Forms
 
@@ -100,14 +99,8 @@ Namespace Microsoft.DirectX.DirectDraw
 
     ''' <summary>Read through a stream, so backslash paths resolve under MONO_IOMAP.</summary>
     Public Sub New(ByVal fileName As String, ByVal description As SurfaceDescription, ByVal device As Device)
-      Me.New(ReadImage(fileName), description, device)
+      Me.New(Direct3D.BaseTexture.ReadImage(fileName), description, device)
     End Sub
-
-    Private Shared Function ReadImage(ByVal fileName As String) As Bitmap
-      Using S As New FileStream(fileName, FileMode.Open, FileAccess.Read)
-        Return New Bitmap(S)
-      End Using
-    End Function
 
     Public Function GetAttachedSurface(ByVal caps As SurfaceCaps) As Surface
       Return Attached
