@@ -16,24 +16,18 @@ Namespace Microsoft.DirectX.Direct3D
   End Enum
   Public Enum Pool
     [Default] = 0
-    Managed = 1
   End Enum
   Public Enum Usage
     None = 0
   End Enum
   Public Enum Format
     A8R8G8B8 = 21
-    D16 = 80
   End Enum
   Public Enum Filter
-    None = 1
-    Point = 2
     Linear = 3
     Triangle = 4
   End Enum
   Public Enum TextureFilter
-    None = 0
-    Point = 1
     Linear = 2
   End Enum
   Public Enum LockFlags
@@ -74,7 +68,6 @@ Namespace Microsoft.DirectX.Direct3D
   End Enum
   Public Enum TextureOperation
     Disable = 1
-    Modulate = 4
     Add = 7
     BlendFactorAlpha = 14
     MultiplyAdd = 25
