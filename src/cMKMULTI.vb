@@ -256,12 +256,12 @@ Partial Public Class cMKMULTI
         Dim Quelle As Rectangle = New Rectangle()
         Ziel.X = ZuX
         Ziel.Y = ZuY
-        Ziel.Width = ZuX + ZuBreite
-        Ziel.Height = ZuY + ZuHöhe
+        Ziel.Width = ZuBreite
+        Ziel.Height = ZuHöhe
         Quelle.X = VonX
         Quelle.Y = VonY
-        Quelle.Width = VonX + VonBreite
-        Quelle.Height = VonY + VonHöhe
+        Quelle.Width = VonBreite
+        Quelle.Height = VonHöhe
         ' Copies from the given surface into back buffer 0 with linear filtering, stretching when
         ' the sizes differ.
         MYDEVICE.StretchRectangle(TheSurface, Quelle, MYDEVICE.GetBackBuffer(0, 0, BackBufferType.Mono), Ziel, TextureFilter.Linear)
@@ -308,8 +308,8 @@ Partial Public Class cMKMULTI
         Dim TheRectangle As New Rectangle()
         TheRectangle.X = VonX
         TheRectangle.Y = VonY
-        TheRectangle.Width = VonX + Breite
-        TheRectangle.Height = VonY + Höhe
+        TheRectangle.Width = Breite
+        TheRectangle.Height = Höhe
         ' Rotate is given in degrees and divided by 57.296 to get radians.
         TheSprite.Draw(TheTextur, TheRectangle, TheFaktor, TheCenter, Rotate / 57.296, TheTarget, Color.White.ToArgb)
         TheRectangle = Nothing

@@ -344,14 +344,24 @@ Public Class MultiTests
     Start3D()
     Dim D As Object = Dev()
     Dim Back As Bitmap = D.GetBackBuffer(0, 0, 0).Image
-    M.LeseSkyBild(Img("sky.bmp", 720, 180, Color.Red))
+    ' Only source 440-460, 140-160 is red: the centre of the 360x180 window at 270,60 that yaw
+    ' 90 and pitch 60 show.
+    Dim P As String = Path.Combine(Temp, "sky.bmp")
+    Using B As New Bitmap(1440, 720), G As Graphics = Graphics.FromImage(B)
+      G.Clear(Color.Black)
+      G.FillRectangle(Brushes.Red, 440, 140, 20, 20)
+      B.Save(P, Imaging.ImageFormat.Bmp)
+    End Using
+    M.LeseSkyBild(P)
+    M.camRotatedX = 90
+    M.camRotatedY = 60
     M.StartSynchronisation(True)
     M.EndeSynchronisation(FRAMES.Frame50ProSekunde)
-    Assert.Equal(Color.Red.ToArgb(), Back.GetPixel(10, 10).ToArgb())
+    Assert.Equal(Color.Red.ToArgb(), Back.GetPixel(Back.Width \ 2, Back.Height \ 2).ToArgb())
     M.LöscheSkyBild()
     M.StartSynchronisation(True)
     M.EndeSynchronisation(FRAMES.Frame50ProSekunde)
-    Assert.Equal(Color.Black.ToArgb(), Back.GetPixel(10, 10).ToArgb())
+    Assert.Equal(Color.Black.ToArgb(), Back.GetPixel(Back.Width \ 2, Back.Height \ 2).ToArgb())
 
     Dim Drawn As IList = Game.Field(M, "TheSprite").Drawn
     Dim S As Microsoft.DirectX.Direct3D.Texture = Nothing
@@ -367,6 +377,8 @@ Public Class MultiTests
     Assert.Equal(New Size(320, 32), Font.Image.Size)
     Drawn.Clear()
     M.ZeichenAusgabe(0, 0, "Q"c)
+    Dim Sources As IList = Game.Field(M, "TheSprite").Sources
+    Assert.Equal(New Rectangle(256, 0, 16, 16), Sources(Sources.Count - 1))
     M.TextAusgabe(0, 20, "Ab 1.#", False)
     Assert.Equal(6, Drawn.Count)
     Assert.All(Drawn.Cast(Of Object), Sub(T) Assert.Same(Font, T))
@@ -401,6 +413,7 @@ Public Class MultiTests
     Start3D()
     Dim X As String = Path.Combine(Temp, "box.x")
     File.WriteAllText(X, "xof 0302txt 0032" & vbLf &
+      "template Material { <3D82AB4D-62DA-11CF-AB39-0020AF71E433> ColorRGBA faceColor; FLOAT power; ColorRGB specularColor; ColorRGB emissiveColor; [...] }" & vbLf &
       "Mesh { 3; 0.0;0.0;0.0;, 1.0;0.0;0.0;, 0.0;1.0;0.0;; 1; 3;0,1,2;;" & vbLf &
       " MeshMaterialList { 2; 1; 0;;" & vbLf &
       "  Material { 1.0;0.0;0.0;1.0;; 5.0; 1.0;1.0;1.0;; 0.0;0.0;0.0;; }" & vbLf &

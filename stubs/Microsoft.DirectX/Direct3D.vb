@@ -382,12 +382,15 @@ Namespace Microsoft.DirectX.Direct3D
     Implements IDisposable
     ''' <summary>The textures drawn, in order.</summary>
     Public ReadOnly Drawn As New List(Of Texture)
+    ''' <summary>The source rectangle of each draw, in the same order.</summary>
+    Public ReadOnly Sources As New List(Of Rectangle)
 
     Public Sub New(ByVal device As Device)
     End Sub
 
     Public Sub Draw(ByVal srcTexture As Texture, ByVal srcRectangle As Rectangle, ByVal scaling As Vector2, ByVal rotationCenter As Vector2, ByVal rotationAngle As Single, ByVal position As Vector2, ByVal color As Integer)
       Drawn.Add(srcTexture)
+      Sources.Add(srcRectangle)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -402,10 +405,10 @@ Namespace Microsoft.DirectX.Direct3D
       Owner = device
     End Sub
 
-    ''' <summary>Reads the Material blocks of a text .x file: faceColor, power, specularColor, emissiveColor.</summary>
+    ''' <summary>Reads the Material data blocks of a text .x file (faceColor, power, specularColor, emissiveColor), skipping template declarations.</summary>
     Public Shared Function FromFile(ByVal filename As String, ByVal options As MeshFlags, ByVal device As Device, ByRef materials() As ExtendedMaterial) As Mesh
       Dim Found As New List(Of ExtendedMaterial)
-      For Each Block As RegularExpressions.Match In RegularExpressions.Regex.Matches(File.ReadAllText(filename), "\bMaterial\b[^{]*\{([^}]*)")
+      For Each Block As RegularExpressions.Match In RegularExpressions.Regex.Matches(RegularExpressions.Regex.Replace(File.ReadAllText(filename), "\btemplate\s+\w+\s*\{[^}]*\}", ""), "\bMaterial\b[^{]*\{([^}]*)")
         Dim Numbers As RegularExpressions.MatchCollection = RegularExpressions.Regex.Matches(Block.Groups(1).Value, "-?[0-9]+(\.[0-9]+)?")
         Dim V As Func(Of Integer, Integer) = Function(k) CInt(Single.Parse(Numbers(k).Value, Globalization.CultureInfo.InvariantCulture) * 255)
         Dim E As New ExtendedMaterial
