@@ -134,8 +134,8 @@ Public Class MKDRAW
         With MyRectangle
             .X = XFarbe
             .Y = YFarbe
-            .Width = SchirmBreite - 1
-            .Height = SchirmHöhe - 1
+            .Width = SchirmBreite
+            .Height = SchirmHöhe
         End With
         If Not Transparent Then MyBackBuffer.DrawFast(XPos, YPos, MyPlayFieldSurface, MyRectangle, Microsoft.DirectX.DirectDraw.DrawFastFlags.Wait) Else MyBackBuffer.DrawFast(XPos, YPos, MyPlayFieldSurface, MyRectangle, Microsoft.DirectX.DirectDraw.DrawFastFlags.Wait Or Microsoft.DirectX.DirectDraw.DrawFastFlags.SourceColorKey)
         MyRectangle = Nothing

@@ -172,6 +172,7 @@ Public Class DrawSoundTests
     D.KopierePlayFieldStrechBild(1, -10, 390, 32, 32, 0, 0, 16, 16, False)
     S = Frame(Sub() D.ShowDualPlayField(320, 200, False))
     AssertPixel(Red, S, 304, 184)
+    AssertPixel(Red, S, 319, 199)
     AssertPixel(Color.Black, S, 303, 183)
     ' Window offsets beyond the playfield are held at 320,200 and 0,0.
     AssertPixel(Red, Frame(Sub() D.ShowDualPlayField(900, 700, False)), 304, 184)
