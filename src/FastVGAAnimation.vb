@@ -312,10 +312,8 @@ Public Class FastVGAAnimation
     ''' </summary>
     Public Sub MovePath(ByVal ObjektNummer As Byte)
         If Objekt(ObjektNummer).Enabled = False Then Exit Sub
-        If Objekt(ObjektNummer).X < Objekt(ObjektNummer).PathX(Objekt(ObjektNummer).PathN) Then Objekt(ObjektNummer).X += Objekt(ObjektNummer).XSP
-        If Objekt(ObjektNummer).X > Objekt(ObjektNummer).PathX(Objekt(ObjektNummer).PathN) Then Objekt(ObjektNummer).X -= Objekt(ObjektNummer).XSP
-        If Objekt(ObjektNummer).Y < Objekt(ObjektNummer).PathY(Objekt(ObjektNummer).PathN) Then Objekt(ObjektNummer).Y += Objekt(ObjektNummer).YSP
-        If Objekt(ObjektNummer).Y > Objekt(ObjektNummer).PathY(Objekt(ObjektNummer).PathN) Then Objekt(ObjektNummer).Y -= Objekt(ObjektNummer).YSP
+        If Objekt(ObjektNummer).X < Objekt(ObjektNummer).PathX(Objekt(ObjektNummer).PathN) Then Objekt(ObjektNummer).X += Objekt(ObjektNummer).XSP Else If Objekt(ObjektNummer).X > Objekt(ObjektNummer).PathX(Objekt(ObjektNummer).PathN) Then Objekt(ObjektNummer).X -= Objekt(ObjektNummer).XSP
+        If Objekt(ObjektNummer).Y < Objekt(ObjektNummer).PathY(Objekt(ObjektNummer).PathN) Then Objekt(ObjektNummer).Y += Objekt(ObjektNummer).YSP Else If Objekt(ObjektNummer).Y > Objekt(ObjektNummer).PathY(Objekt(ObjektNummer).PathN) Then Objekt(ObjektNummer).Y -= Objekt(ObjektNummer).YSP
         ' A waypoint counts as reached when X and Y are both less than 4 away from it. Example: X
         ' 0, target 10 and XSP 4 give 4, then 8, and 8 counts as reached.
         If (Objekt(ObjektNummer).X - 4 < Objekt(ObjektNummer).PathX(Objekt(ObjektNummer).PathN)) AndAlso (Objekt(ObjektNummer).X + 4 > Objekt(ObjektNummer).PathX(Objekt(ObjektNummer).PathN)) AndAlso (Objekt(ObjektNummer).Y - 4 < Objekt(ObjektNummer).PathY(Objekt(ObjektNummer).PathN)) AndAlso (Objekt(ObjektNummer).Y + 4 > Objekt(ObjektNummer).PathY(Objekt(ObjektNummer).PathN)) Then
