@@ -934,9 +934,9 @@ Public Class cANIM
 
     Public Function APIPath() As String
         Dim MyText As String
-        ' StartupPath has no trailing backslash. One is added so file names can be appended
-        ' directly.
-        MyText = Application.StartupPath & "\"
+        ' StartupPath has no trailing separator. The platform's one (a backslash on Windows) is
+        ' added so file names can be appended directly.
+        MyText = Application.StartupPath & IO.Path.DirectorySeparatorChar
         APIPath = MyText
     End Function
 
