@@ -404,7 +404,7 @@ Partial Public Class cMKMULTI
     MakeRechteck(X + ViertelKG, Y + ViertelKG - ViertelKG + ViertelKG, Z + ViertelKG - ViertelKG, X + ViertelKG, Y + ViertelKG - ViertelKG + 2 * ViertelKG, Z + ViertelKG - ViertelKG, _
              X + ViertelKG + ViertelKG, Y + ViertelKG - ViertelKG + 2 * ViertelKG, Z + ViertelKG - ViertelKG, _
              X + ViertelKG + ViertelKG, Y + ViertelKG - ViertelKG + ViertelKG, Z + ViertelKG - ViertelKG, _
-             AUSRICHTUNGC.Keine, AUSRICHTUNGC.Keine, AUSRICHTUNGC.Plus, Vertex, Count + 78)
+             AUSRICHTUNGC.Keine, AUSRICHTUNGC.Keine, AUSRICHTUNGC.Minus, Vertex, Count + 78)
 
     ' hinten 
     MakeRechteck(X + ViertelKG, Y + ViertelKG - ViertelKG, Z + ViertelKG, X + ViertelKG, Y + ViertelKG - ViertelKG + ViertelKG, Z + ViertelKG - ViertelKG, _
@@ -414,7 +414,7 @@ Partial Public Class cMKMULTI
     MakeRechteck(X + ViertelKG, Y + ViertelKG - ViertelKG + 2 * ViertelKG, Z + ViertelKG - ViertelKG, X + ViertelKG, Y + ViertelKG - ViertelKG + 3 * ViertelKG, Z + ViertelKG, _
              X + ViertelKG + ViertelKG, Y + ViertelKG - ViertelKG + 3 * ViertelKG, Z + ViertelKG, _
              X + ViertelKG + ViertelKG, Y + ViertelKG - ViertelKG + 2 * ViertelKG, Z + ViertelKG - ViertelKG, _
-             AUSRICHTUNGC.Keine, AUSRICHTUNGC.Plus, AUSRICHTUNGC.Keine, Vertex, Count + 90)
+             AUSRICHTUNGC.Keine, AUSRICHTUNGC.Plus, AUSRICHTUNGC.Minus, Vertex, Count + 90)
 
     'links 
     MakeRechteck(X + ViertelKG - ViertelKG, Y + ViertelKG - ViertelKG + ViertelKG, Z + ViertelKG, X + ViertelKG - ViertelKG, Y + ViertelKG - ViertelKG + 2 * ViertelKG, Z + ViertelKG, _

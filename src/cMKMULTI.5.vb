@@ -31,9 +31,9 @@ Partial Public Class cMKMULTI
     ' have two non-zero components, not one.
     MakeRechteck(X + r - r, Y + r - r, Z + r + r, X + r - r, Y + r - r + H, Z + r + r, X + r, Y + r - r + H, Z + r + 2 * r, X + r, Y + r - r, Z + r + 2 * r, AUSRICHTUNGC.Minus, AUSRICHTUNGC.Keine, AUSRICHTUNGC.Plus, Vertex, Count + 66)
     MakeRechteck(X + r + r, Y + r - r, Z + r + 2 * r, X + r + r, Y + r - r + H, Z + r + 2 * r, X + r + 2 * r, Y + r - r + H, Z + r + r, X + r + 2 * r, Y + r - r, Z + r + r, AUSRICHTUNGC.Plus, AUSRICHTUNGC.Keine, AUSRICHTUNGC.Plus, Vertex, Count + 72)
-    MakeRechteck(X + r, Y + r - r, Z + r - r, X + r, Y + r - r + H, Z + r - r, X + r + r, Y + r - r + H, Z + r - r, X + r + r, Y + r - r, Z + r - r, AUSRICHTUNGC.Keine, AUSRICHTUNGC.Keine, AUSRICHTUNGC.Plus, Vertex, Count + 78)
+    MakeRechteck(X + r, Y + r - r, Z + r - r, X + r, Y + r - r + H, Z + r - r, X + r + r, Y + r - r + H, Z + r - r, X + r + r, Y + r - r, Z + r - r, AUSRICHTUNGC.Keine, AUSRICHTUNGC.Keine, AUSRICHTUNGC.Minus, Vertex, Count + 78)
     MakeRechteck(X + r, Y + r - r, Z + r, X + r, Y + r - r, Z + r - r, X + r + r, Y + r - r, Z + r - r, X + r + r, Y + r - r, Z + r, AUSRICHTUNGC.Keine, AUSRICHTUNGC.Minus, AUSRICHTUNGC.Minus, Vertex, Count + 84)
-    MakeRechteck(X + r, Y + r - r + H, Z + r - r, X + r, Y + r - r + H, Z + r, X + r + r, Y + r - r + H, Z + r, X + r + r, Y + r - r + H, Z + r - r, AUSRICHTUNGC.Keine, AUSRICHTUNGC.Plus, AUSRICHTUNGC.Keine, Vertex, Count + 90)
+    MakeRechteck(X + r, Y + r - r + H, Z + r - r, X + r, Y + r - r + H, Z + r, X + r + r, Y + r - r + H, Z + r, X + r + r, Y + r - r + H, Z + r - r, AUSRICHTUNGC.Keine, AUSRICHTUNGC.Plus, AUSRICHTUNGC.Minus, Vertex, Count + 90)
     MakeRechteck(X + r - r, Y + r - r, Z + r, X + r - r, Y + r - r + H, Z + r, X + r, Y + r - r + H, Z + r - r, X + r, Y + r - r, Z + r - r, AUSRICHTUNGC.Minus, AUSRICHTUNGC.Keine, AUSRICHTUNGC.Minus, Vertex, Count + 96)
     MakeRechteck(X + r + r, Y + r - r, Z + r - r, X + r + r, Y + r - r + H, Z + r - r, X + r + 2 * r, Y + r - r + H, Z + r, X + r + 2 * r, Y + r - r, Z + r, AUSRICHTUNGC.Plus, AUSRICHTUNGC.Keine, AUSRICHTUNGC.Minus, Vertex, Count + 102)
     ' These triangles fill the cut corners of the bottom and top caps so the caps match the
