@@ -429,7 +429,7 @@ Partial Public Class cMKMULTI
           ' Texturbuffer A und Textur B addieren
           MYDEVICE.TextureState(1).ColorOperation = Microsoft.DirectX.Direct3D.TextureOperation.Add
           MYDEVICE.TextureState(1).ColorArgument1 = Microsoft.DirectX.Direct3D.TextureArgument.TextureColor ' 2
-          MYDEVICE.TextureState(1).ColorArgument2 = Microsoft.DirectX.Direct3D.TextureArgument.TextureColor ' 2
+          MYDEVICE.TextureState(1).ColorArgument2 = Microsoft.DirectX.Direct3D.TextureArgument.Current ' 1
         Case 2
           ' Multiplizieren und Addieren
           MYDEVICE.TextureState(1).ColorOperation = Microsoft.DirectX.Direct3D.TextureOperation.MultiplyAdd
