@@ -17,9 +17,7 @@ Public Class cMKSIMPLEMESH
     Private TexturMaterial As Material
 
     Public Sub LeseMesh(ByVal DateiName As String, ByVal TexturName As String, ByVal TheAbientLight As Color, ByVal TheDevice As Device)
-        ' Under On Error Resume Next, load failures never reach the caller, and the remaining
-        ' statements still run.
-        On Error Resume Next
+        ' A mesh or texture that cannot be read raises its error to the caller.
         Dim i As Integer
 
         '
@@ -86,10 +84,9 @@ Public Class cMKSIMPLEMESH
     End Sub
 
     ''' <summary>
-    ''' Each step is multiplied in on the left, which builds Rz*Ry*Rx*S*T. With DirectX row vectors,
-    ''' a vertex is turned about Z, then Y, then X, then scaled along the world axes, then moved.
-    ''' Example: with RotateZ 90 and Scale (2,1,1), the point (1,0,0) becomes (0,1,0) and is not
-    ''' stretched.
+    ''' Each step is multiplied in on the left, which builds S*Rz*Ry*Rx*T. With DirectX row vectors,
+    ''' a vertex is scaled along the figure's own axes, turned about Z, then Y, then X, then moved.
+    ''' Example: with RotateZ 90 and Scale (2,1,1), the point (1,0,0) becomes (0,2,0).
     ''' </summary>
     Private Sub MeshTransformation(ByVal Position As Vector3, ByVal Scale As Vector3, _
                                    ByVal RotateX As Integer, ByVal RotateY As Integer, _
@@ -120,11 +117,6 @@ Public Class cMKSIMPLEMESH
         TempWorldMatrix.Translate(Position)
         TempMatrix = Matrix.Multiply(TempWorldMatrix, TempMatrix)
 
-        ' [ Grund Matrix * Scalier Matrix ]
-        TempWorldMatrix = Matrix.Identity
-        TempWorldMatrix.Scale(Scale)
-        TempMatrix = Matrix.Multiply(TempWorldMatrix, TempMatrix)
-
         ' [ Grund Matrix * Rotatier Matrix X-Achse ]
         TempWorldMatrix = Matrix.Identity
         ' Angles are whole degrees, so DegreeToRadian(90) gives about 1.5708.
@@ -139,6 +131,11 @@ Public Class cMKSIMPLEMESH
         ' [ Grund Matrix * Rotatier Matrix Z-Achse ]
         TempWorldMatrix = Matrix.Identity
         TempWorldMatrix.RotateZ(Geometry.DegreeToRadian(RotateZ))
+        TempMatrix = Matrix.Multiply(TempWorldMatrix, TempMatrix)
+
+        ' [ Grund Matrix * Scalier Matrix ]
+        TempWorldMatrix = Matrix.Identity
+        TempWorldMatrix.Scale(Scale)
         TempMatrix = Matrix.Multiply(TempWorldMatrix, TempMatrix)
 
         TheDevice.Transform.World = TempMatrix
