@@ -262,6 +262,7 @@ Public Class MultiTests
     M.ÜbergabeDrawPrimitiveMulti(A, 0, 1, 0)
     M.SetzeMultiTextur(0, 1, 1, False)
     Assert.Equal("Add", D.TextureState(1).ColorOperation.ToString())
+    Assert.Equal("TextureColor Current", D.TextureState(1).ColorArgument1.ToString() & " " & D.TextureState(1).ColorArgument2.ToString())
     Assert.Equal(1, D.TextureState(1).TextureCoordinateIndex)
     Assert.Equal(4, D.GetTexture(1).Image.Width)
     M.PolygoneRedernMulti(0, 0, 1)
@@ -431,6 +432,12 @@ Public Class MultiTests
     Assert.Equal(6, A.Texture.Image.Width)
     Near(1, A.World.M41) : Near(2, A.World.M42) : Near(3, A.World.M43)
     Assert.Equal(Microsoft.DirectX.Matrix.Identity, D.Transform.World)
+    ' Scale (2, 1, 1) stretches the figure along its own X axis before the turn, so with Z turned
+    ' 90 the point (1, 0, 0) comes to (0, 2, 0).
+    Dim Mesh As cMKSIMPLEMESH = Game.Field(M, "SimpleMeshBuffer")(0)
+    Mesh.MaleMesh(V(0, 0, 0), V(2, 1, 1), 0, 0, 90, D)
+    Near(0, LastDraw().World.M11) : Near(2, LastDraw().World.M12)
+    Assert.Throws(Of FileNotFoundException)(Sub() M.LeseMeshSimple(1, Path.Combine(Temp, "missing.x"), Img("skin.bmp", 6, 6, Color.Gray)))
     M.LöscheMeshSimple(0)
     Assert.Throws(Of NullReferenceException)(Sub() M.LöscheMeshSimple(0))
   End Sub
