@@ -96,6 +96,7 @@ Public Class MKDRAW
             .SurfaceCaps.SystemMemory = True
         End With
         MyPlayFieldSurface = New Microsoft.DirectX.DirectDraw.Surface(Paramater, MyPlayFieldSurfaceDescription, MyDevice)
+        Paramater.Dispose()
         If Transparent Then
             MyPlayFieldSurfaceColorKey = New Microsoft.DirectX.DirectDraw.ColorKey
             ' Pure black is the transparent color, so black pixels are skipped when the surface is

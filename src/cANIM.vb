@@ -185,6 +185,8 @@ Public Class cANIM
         LoadAmal(AmalDateiName)
         ' A 20×12 grid of 32 px tiles is 640×384. The bitmap is created here, so MakeMap and
         ' KopiereMap work only after LoadMap.
+        If BitMapMapKomplettG IsNot Nothing Then BitMapMapKomplettG.Dispose()
+        If BitMapMapKomplett IsNot Nothing Then BitMapMapKomplett.Dispose()
         BitMapMapKomplett = New System.Drawing.Bitmap(640, 384)
         BitMapMapKomplettG = System.Drawing.Graphics.FromImage(BitMapMapKomplett)
     End Sub
@@ -220,7 +222,9 @@ Public Class cANIM
         On Error Resume Next
         ' If the file cannot be loaded, both assignments are skipped and the fields keep their
         ' previous value. That value is Nothing on first use, so later drawing calls then throw.
-        BitMapIconKomplett = New System.Drawing.Bitmap(System.Drawing.Image.FromFile(DateiName))
+        Using Bild As System.Drawing.Image = System.Drawing.Image.FromFile(DateiName)
+            BitMapIconKomplett = New System.Drawing.Bitmap(Bild)
+        End Using
         BitMapIconKomplettG = System.Drawing.Graphics.FromImage(BitMapIconKomplett)
     End Sub
     Public Sub FreeIcon()
@@ -231,12 +235,16 @@ Public Class cANIM
     End Sub
     Public Sub LoadSprite(ByVal BitMapDateiName As String, ByVal SchadowDateiName As String)
         On Error Resume Next
-        BitMapSpriteKomplett = New System.Drawing.Bitmap(System.Drawing.Image.FromFile(BitMapDateiName))
+        Using Bild As System.Drawing.Image = System.Drawing.Image.FromFile(BitMapDateiName)
+            BitMapSpriteKomplett = New System.Drawing.Bitmap(Bild)
+        End Using
         BitMapSpriteKomplettG = System.Drawing.Graphics.FromImage(BitMapSpriteKomplett)
         ' Pure black pixels become transparent, so black never shows as a visible color in the
         ' sprite sheet. The shadow sheet is treated the same way.
         BitMapSpriteKomplett.MakeTransparent(System.Drawing.Color.Black)
-        BitMapSpriteKomplettShadow = New System.Drawing.Bitmap(System.Drawing.Image.FromFile(SchadowDateiName))
+        Using Bild As System.Drawing.Image = System.Drawing.Image.FromFile(SchadowDateiName)
+            BitMapSpriteKomplettShadow = New System.Drawing.Bitmap(Bild)
+        End Using
         BitMapSpriteKomplettGShadow = System.Drawing.Graphics.FromImage(BitMapSpriteKomplettShadow)
         BitMapSpriteKomplettShadow.MakeTransparent(System.Drawing.Color.Black)
     End Sub
@@ -252,10 +260,14 @@ Public Class cANIM
     End Sub
     Public Sub LoadFont(ByVal BitMapDateiName As String, ByVal SchadowDateiName As String)
         On Error Resume Next
-        BitMapFontKomplett = New System.Drawing.Bitmap(System.Drawing.Image.FromFile(BitMapDateiName))
+        Using Bild As System.Drawing.Image = System.Drawing.Image.FromFile(BitMapDateiName)
+            BitMapFontKomplett = New System.Drawing.Bitmap(Bild)
+        End Using
         BitMapFontKomplettG = System.Drawing.Graphics.FromImage(BitMapFontKomplett)
         BitMapFontKomplett.MakeTransparent(System.Drawing.Color.Black)
-        BitMapFontKomplettShadow = New System.Drawing.Bitmap(System.Drawing.Image.FromFile(SchadowDateiName))
+        Using Bild As System.Drawing.Image = System.Drawing.Image.FromFile(SchadowDateiName)
+            BitMapFontKomplettShadow = New System.Drawing.Bitmap(Bild)
+        End Using
         BitMapFontKomplettGShadow = System.Drawing.Graphics.FromImage(BitMapFontKomplettShadow)
         BitMapFontKomplettShadow.MakeTransparent(System.Drawing.Color.Black)
     End Sub
@@ -271,7 +283,9 @@ Public Class cANIM
     End Sub
     Public Sub LoadPic(ByVal DateiName As String)
         On Error Resume Next
-        BitMapPicKomplett = New System.Drawing.Bitmap(System.Drawing.Image.FromFile(DateiName))
+        Using Bild As System.Drawing.Image = System.Drawing.Image.FromFile(DateiName)
+            BitMapPicKomplett = New System.Drawing.Bitmap(Bild)
+        End Using
         BitMapPicKomplettG = System.Drawing.Graphics.FromImage(BitMapPicKomplett)
     End Sub
     Public Sub FreePic()

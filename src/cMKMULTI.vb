@@ -349,7 +349,6 @@ Partial Public Class cMKMULTI
         Next YF
     End Sub
     Public Sub LeseZeichensatz(ByVal DateiName As String, ByVal Modus As Boolean)
-        On Error Resume Next
         If Modus = False Then
             FontBuffer = TextureLoader.FromFile(MYDEVICE, DateiName)
         Else
@@ -360,7 +359,7 @@ Partial Public Class cMKMULTI
     End Sub
     Public Sub LöscheZeichensatz()
         On Error Resume Next
-        ' Only drops the reference here, unlike LöscheSkyBild, which calls Dispose.
+        FontBuffer.Dispose()
         FontBuffer = Nothing
     End Sub
     Public Sub ZeichenAusgabe(ByVal X As Integer, ByVal Y As Integer, ByVal C As Char)
