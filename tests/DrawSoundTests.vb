@@ -57,7 +57,7 @@ Public Class DrawSoundTests
                  (Screen.GetPixel(X, Y).ToArgb() And &HFFFFFF).ToString("X6") & " at " & X & "," & Y)
   End Sub
 
-  ' ---- 9 DirectDraw screen ----
+  ' ---- DirectDraw screen ----
 
   <Fact>
   Public Sub ScreenShowsTheFlippedBackBufferAndPacesFrames()
@@ -92,7 +92,7 @@ Public Class DrawSoundTests
     D.DeAktiviere(F, False, False)
   End Sub
 
-  ' ---- 10 2D images, 11 dual playfield ----
+  ' ---- 2D images, dual playfield ----
 
   <Fact>
   Public Sub ImagesAreCopiedAndStretchedWithBlackKeyedOut()
@@ -219,7 +219,7 @@ Public Class DrawSoundTests
     D.DeAktiviere(F, True, True)
   End Sub
 
-  ' ---- 12 bitmap font ----
+  ' ---- bitmap font ----
 
   ''' <summary>Colour of font cell N: never black.</summary>
   Private Shared Function CellColour(ByVal N As Integer) As Color
@@ -272,7 +272,7 @@ Public Class DrawSoundTests
     End Try
   End Sub
 
-  ' ---- 6 (part) map tiles into the playfield ----
+  ' ---- map tiles into the playfield ----
 
   <Fact>
   Public Sub MapTilesAreDrawnIntoThePlayfield()
@@ -307,7 +307,7 @@ Public Class DrawSoundTests
     D.DeAktiviere(F, True, False)
   End Sub
 
-  ' ---- 16 sound effects ----
+  ' ---- sound effects ----
 
   Private Function Wave(ByVal Name As String, ByVal Rate As Integer) As String
     Dim P As String = Path.Combine(Temp, Name)
@@ -349,7 +349,7 @@ Public Class DrawSoundTests
     S.DeAktiviere(F)
   End Sub
 
-  ' ---- 17 MIDI music, 18 wave sound ----
+  ' ---- MIDI music, wave sound ----
 
   ''' <summary>A one-track MIDI file at 96 ticks a quarter and 400000 us a quarter; 72 ticks is 300 ms.</summary>
   Private Function Midi(ByVal Name As String) As String

@@ -69,7 +69,7 @@ Public Class MultiTests
     Return Process.Start(New ProcessStartInfo("xdotool", "keydown " & Key & " sleep 1 keyup " & Key) With {.UseShellExecute = False})
   End Function
 
-  ' ---- 19 3D device and frame ----
+  ' ---- 3D device and frame ----
 
   <Fact>
   Public Sub DeviceStartsOnTheFormRunsAFrameAndSetsBlending()
@@ -99,7 +99,7 @@ Public Class MultiTests
     Assert.Null(Game.Field(M, "MYDEVICE"))
   End Sub
 
-  ' ---- 20 camera ----
+  ' ---- camera ----
 
   <Fact>
   Public Sub CameraViewFromPositionAndAngleAndTurnsAndWalksOnKeys()
@@ -137,7 +137,7 @@ Public Class MultiTests
     Assert.Equal(90S, M.camRotatedX)
   End Sub
 
-  ' ---- 21 level parts ----
+  ' ---- level parts ----
 
   <Fact>
   Public Sub DrawWürfelDrawsItsTurnedCubeWithTextureT()
@@ -185,7 +185,7 @@ Public Class MultiTests
     Assert.Equal(FaceParts.Length + 4 * CellParts.Length, CInt(Dev().Draws.Count))
   End Sub
 
-  ' ---- 22 own geometry ----
+  ' ---- own geometry ----
 
   <Fact>
   Public Sub BuildersWriteKnownVerticesAndTurningTurnsThem()
@@ -245,7 +245,7 @@ Public Class MultiTests
     Next
   End Sub
 
-  ' ---- 23 multi-texture buffers ----
+  ' ---- multi-texture buffers ----
 
   <Fact>
   Public Sub MultiBufferIsFilledTurnedTexturedAndDrawn()
@@ -286,7 +286,7 @@ Public Class MultiTests
     Assert.Throws(Of NullReferenceException)(Sub() M.FreigabeMultiVertexBuffer(0))
   End Sub
 
-  ' ---- 24 ray collision ----
+  ' ---- ray collision ----
 
   <Fact>
   Public Sub RaysHitAndMissAKnownTriangle()
@@ -311,7 +311,7 @@ Public Class MultiTests
     M.FreigabeVertexBuffer(1)
   End Sub
 
-  ' ---- 25 box and sphere collision ----
+  ' ---- box and sphere collision ----
 
   <Fact>
   Public Sub BoxAndSphereCollision()
@@ -338,7 +338,7 @@ Public Class MultiTests
     Assert.True(M.RaumCollision(V(0, 0, 0), V(10, 10, 10), V(-0.01, 5, 5)))
   End Sub
 
-  ' ---- 26 sky, sprites, 3D text ----
+  ' ---- sky, sprites, 3D text ----
 
   <Fact>
   Public Sub SkySpritesAndText()
@@ -393,7 +393,7 @@ Public Class MultiTests
     Assert.Null(Game.Field(M, "FontBuffer"))
   End Sub
 
-  ' ---- 27 texture animation ----
+  ' ---- texture animation ----
 
   <Fact>
   Public Sub TextureAnimationRunsFromStartToEndAndWraps()
@@ -407,7 +407,7 @@ Public Class MultiTests
     Assert.Equal(New Integer() {3, 3, 3, 4, 4, 4, 5, 5, 5, 3}, Seen.ToArray())
   End Sub
 
-  ' ---- 28 mesh ----
+  ' ---- mesh ----
 
   <Fact>
   Public Sub MeshDrawsEachMaterialAndRestoresTheWorld()
@@ -442,7 +442,7 @@ Public Class MultiTests
     Assert.Throws(Of NullReferenceException)(Sub() M.LöscheMeshSimple(0))
   End Sub
 
-  ' ---- 8 3D level drawing ----
+  ' ---- 3D level drawing ----
 
   ''' <summary>Writes a level as LeseLevel reads it: light, then 257 parts of 14 fields each.</summary>
   Private Function LevelFile(ByVal Parts As Dictionary(Of Integer, Object())) As String
@@ -513,7 +513,7 @@ Public Class MultiTests
     End Try
   End Sub
 
-  ' ---- 29 utilities ----
+  ' ---- utilities ----
 
   <Fact>
   Public Sub Utilities()
