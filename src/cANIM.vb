@@ -1,5 +1,4 @@
 Imports UserDefault.mModul
-Imports UserDefault.Form1
 
 ''' <summary>
 ''' There are two off-screen targets: the back buffer at the size given to Init, and the Z buffer at
@@ -361,54 +360,42 @@ Public Class cANIM
     ''' </summary>
     Public Sub KopiereSprite(ByVal N As Byte, ByVal X As Int32, ByVal Y As Int32, ByVal DualPlayField As Boolean, ByVal Shadow As Boolean)
         If IsWindowClosed Then Exit Sub
-        Dim bX As Int32
-        Dim bY As Int32
-        Dim _Rect As System.Drawing.Rectangle
-        bX = X
-        bY = Y
-        Dim _Temp1 = SpritePotX(N)
-        Dim _Temp2 = SpritePotY(N)
-        _Rect.X = _Temp1
-        _Rect.Y = _Temp2
-        _Rect.Width = 32
-        _Rect.Height = 32
+        Dim Rect As System.Drawing.Rectangle
+        Rect.X = SpritePotX(N)
+        Rect.Y = SpritePotY(N)
+        Rect.Width = 32
+        Rect.Height = 32
         If Not DualPlayField Then
             ' The shadow is drawn first, 2 px right and down, so the sprite drawn next covers all
             ' of it except the lower-right edge.
-            If Shadow Then MyGraphic.DrawImage(BitMapSpriteKomplettShadow, bX + 2, bY + 2, _Rect, System.Drawing.GraphicsUnit.Pixel)
-            MyGraphic.DrawImage(BitMapSpriteKomplett, bX, bY, _Rect, System.Drawing.GraphicsUnit.Pixel)
+            If Shadow Then MyGraphic.DrawImage(BitMapSpriteKomplettShadow, X + 2, Y + 2, Rect, System.Drawing.GraphicsUnit.Pixel)
+            MyGraphic.DrawImage(BitMapSpriteKomplett, X, Y, Rect, System.Drawing.GraphicsUnit.Pixel)
         Else
-            If Shadow Then MyZGraph.DrawImage(BitMapSpriteKomplettShadow, bX + 2, bY + 2, _Rect, System.Drawing.GraphicsUnit.Pixel)
-            MyZGraph.DrawImage(BitMapSpriteKomplett, bX, bY, _Rect, System.Drawing.GraphicsUnit.Pixel)
+            If Shadow Then MyZGraph.DrawImage(BitMapSpriteKomplettShadow, X + 2, Y + 2, Rect, System.Drawing.GraphicsUnit.Pixel)
+            MyZGraph.DrawImage(BitMapSpriteKomplett, X, Y, Rect, System.Drawing.GraphicsUnit.Pixel)
         End If
-        _Rect = Nothing
+        Rect = Nothing
     End Sub
     ''' <summary>
     ''' N selects the glyph cell. A value above 40 raises an index error.
     ''' </summary>
     Public Sub KopiereFont(ByVal N As Byte, ByVal X As Int32, ByVal Y As Int32, ByVal DualPlayField As Boolean, ByVal Shadow As Boolean)
         If IsWindowClosed Then Exit Sub
-        Dim bX As Int32
-        Dim bY As Int32
-        Dim _Rect As System.Drawing.Rectangle
-        bX = X
-        bY = Y
-        Dim _Temp1 = FontPotX(N)
-        Dim _Temp2 = FontPotY(N)
-        _Rect.X = _Temp1
-        _Rect.Y = _Temp2
-        _Rect.Width = 16
-        _Rect.Height = 16
+        Dim Rect As System.Drawing.Rectangle
+        Rect.X = FontPotX(N)
+        Rect.Y = FontPotY(N)
+        Rect.Width = 16
+        Rect.Height = 16
         If Not DualPlayField Then
             ' The font shadow sits 1 px right and down. It is drawn before the glyph so the glyph
             ' covers it.
-            If Shadow Then MyGraphic.DrawImage(BitMapFontKomplettShadow, bX + 1, bY + 1, _Rect, System.Drawing.GraphicsUnit.Pixel)
-            MyGraphic.DrawImage(BitMapFontKomplett, bX, bY, _Rect, System.Drawing.GraphicsUnit.Pixel)
+            If Shadow Then MyGraphic.DrawImage(BitMapFontKomplettShadow, X + 1, Y + 1, Rect, System.Drawing.GraphicsUnit.Pixel)
+            MyGraphic.DrawImage(BitMapFontKomplett, X, Y, Rect, System.Drawing.GraphicsUnit.Pixel)
         Else
-            If Shadow Then MyZGraph.DrawImage(BitMapFontKomplettShadow, bX + 1, bY + 1, _Rect, System.Drawing.GraphicsUnit.Pixel)
-            MyZGraph.DrawImage(BitMapFontKomplett, bX, bY, _Rect, System.Drawing.GraphicsUnit.Pixel)
+            If Shadow Then MyZGraph.DrawImage(BitMapFontKomplettShadow, X + 1, Y + 1, Rect, System.Drawing.GraphicsUnit.Pixel)
+            MyZGraph.DrawImage(BitMapFontKomplett, X, Y, Rect, System.Drawing.GraphicsUnit.Pixel)
         End If
-        _Rect = Nothing
+        Rect = Nothing
     End Sub
     ''' <summary>
     ''' N selects the icon cell, with no shadow and no transparency. A value above 40 raises an
@@ -416,23 +403,17 @@ Public Class cANIM
     ''' </summary>
     Public Sub KopiereIcon(ByVal N As Byte, ByVal X As Int32, ByVal Y As Int32, ByVal DualPlayField As Boolean)
         If IsWindowClosed Then Exit Sub
-        Dim bX As Int32
-        Dim bY As Int32
-        Dim _Rect As System.Drawing.Rectangle
-        bX = X
-        bY = Y
-        Dim _Temp1 = IconPotX(N)
-        Dim _Temp2 = IconPotY(N)
-        _Rect.X = _Temp1
-        _Rect.Y = _Temp2
-        _Rect.Width = 32
-        _Rect.Height = 32
+        Dim Rect As System.Drawing.Rectangle
+        Rect.X = IconPotX(N)
+        Rect.Y = IconPotY(N)
+        Rect.Width = 32
+        Rect.Height = 32
         If Not DualPlayField Then
-            MyGraphic.DrawImage(BitMapIconKomplett, bX, bY, _Rect, System.Drawing.GraphicsUnit.Pixel)
+            MyGraphic.DrawImage(BitMapIconKomplett, X, Y, Rect, System.Drawing.GraphicsUnit.Pixel)
         Else
-            MyZGraph.DrawImage(BitMapIconKomplett, bX, bY, _Rect, System.Drawing.GraphicsUnit.Pixel)
+            MyZGraph.DrawImage(BitMapIconKomplett, X, Y, Rect, System.Drawing.GraphicsUnit.Pixel)
         End If
-        _Rect = Nothing
+        Rect = Nothing
     End Sub
     Public Sub KopiereMap(ByVal DualPlayField As Boolean)
         If IsWindowClosed Then Exit Sub
@@ -536,18 +517,10 @@ Public Class cANIM
     End Sub
 
     Public Function GetMapOffset(ByVal X As Int32, ByVal Y As Int32) As Int32
-        Dim Erg As Int32
-        Dim Temp1 As Int32
-        Dim Temp2 As Int32
-        Dim Temp3 As Int32
-        Temp1 = X \ 32
-        Temp2 = Y \ 32
         ' Cells are stored row by row, 20 per row, so X=100, Y=70 gives column 3, row 2, offset
         ' 43. The \ operator truncates toward zero, so X from -31 to -1 still lands in column 0. X
         ' of 640 or more spills into the next row instead of failing.
-        Temp3 = (Temp1 * 1) + (Temp2 * 20)
-        Erg = Temp3
-        GetMapOffset = Erg
+        GetMapOffset = (X \ 32) + (Y \ 32) * 20
     End Function
 
     Private MyFont As System.Drawing.Font
