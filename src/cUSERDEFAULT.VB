@@ -18,8 +18,8 @@ Public Class cUserDefault
     ' ...........................................................................
     ' ... Intern ...............................................................
     Private oFormOther As ViewPortForm
-    Private oFormDirtekt2D As DIRECTX2DFORM
-    Private oFormDirtekt3D As DIRECTX3DFORM
+    Private oFormDirekt2D As DIRECTX2DFORM
+    Private oFormDirekt3D As DIRECTX3DFORM
 	' ***************************************************************************************************************************************************************************************
 	' ***************************************************************************************************************************************************************************************
 	' ***************************************************************************************************************************************************************************************
@@ -113,23 +113,23 @@ Public Class cUserDefault
 	' ***************************************************************************************************************************************************************************************
 	' ... Directx 2D ............................................................................................
 	Public Sub ShowDirectX2DForm()
-		oFormDirtekt2D = New DIRECTX2DFORM
+		oFormDirekt2D = New DIRECTX2DFORM
 		Beep()
-		oFormDirtekt2D.Show()
+		oFormDirekt2D.Show()
         IsWeiter = False
 	End Sub
 	Public Sub CloseDirectX2DForm()
         IsWeiter = True
 		Beep()
-		oFormDirtekt2D.Close()
+		oFormDirekt2D.Close()
 	End Sub
 	Public Sub DeleteDirectX2DForm()
         IsWeiter = True
-		oFormDirtekt2D.Dispose()
-		oFormDirtekt2D = Nothing
+		oFormDirekt2D.Dispose()
+		oFormDirekt2D = Nothing
 	End Sub
 	Public Function GetDirectX2DForm() As Form
-		GetDirectX2DForm = oFormDirtekt2D
+		GetDirectX2DForm = oFormDirekt2D
 	End Function
 	' ... Maps & Amals ..........................................................................................
 	Private IconBuffer() As Byte = New Byte(240) {}
@@ -173,15 +173,7 @@ Public Class cUserDefault
 		Next
 	End Sub
 	Public Function HelpMap(ByVal X As Integer, ByVal Y As Integer) As Integer
-		Dim MyTemp As Integer = 0
-		Dim MyTempHX As Integer
-		Dim MyTempHY As Integer
-		Dim M1 As Integer = MyTemp + (X \ 32)
-		Dim M2 As Integer = MyTemp + (Y \ 32)
-		MyTempHX = M1 * 1
-		MyTempHY = M2 * 20
-		MyTempHX += MyTempHY
-		HelpMap = MyTempHX
+		HelpMap = (X \ 32) + (Y \ 32) * 20
 	End Function
 	Public Sub ClrMap()
 		Dim MyCount As Integer
@@ -237,23 +229,23 @@ Public Class cUserDefault
 	' ***************************************************************************************************************************************************************************************
 	' ... Directx 3D ............................................................................................
 	Public Sub ShowDirectX3DForm()
-		oFormDirtekt3D = New DIRECTX3DFORM
+		oFormDirekt3D = New DIRECTX3DFORM
 		Beep()
-		oFormDirtekt3D.Show()
+		oFormDirekt3D.Show()
         IsWeiter = False
 	End Sub
 	Public Sub CloseDirectX3DForm()
         IsWeiter = True
 		Beep()
-		oFormDirtekt3D.Close()
+		oFormDirekt3D.Close()
 	End Sub
 	Public Sub DeleteDirectX3DForm()
         IsWeiter = True
-		oFormDirtekt3D.Dispose()
-		oFormDirtekt3D = Nothing
+		oFormDirekt3D.Dispose()
+		oFormDirekt3D = Nothing
 	End Sub
 	Public Function GetDirectX3DForm() As Form
-		GetDirectX3DForm = oFormDirtekt3D
+		GetDirectX3DForm = oFormDirekt3D
 	End Function
 	' ... Levels ................................................................................................
 	Private BauteilCog(256) As String
@@ -288,518 +280,518 @@ Public Class cUserDefault
         Dim VisibledBox As Boolean
 		Dim MyCount As Integer
 		Dim MyType As Byte
-		Dim Ras1 As Single
-		Dim Ras2 As Single
-		Dim Ras3 As Single
-		Dim Ras4 As Short
-		Dim Ras5 As Short
-		Dim Ras6 As Short
+		Dim PositionX As Single
+		Dim PositionY As Single
+		Dim PositionZ As Single
+		Dim PositionXR As Short
+		Dim PositionYR As Short
+		Dim PositionZR As Short
 		MaximalBox = 0
 		For MyCount = 0 To 255
-			Ras1 = BauteilPositionX(MyCount)
-			Ras2 = BauteilPositionY(MyCount)
-			Ras3 = BauteilPositionZ(MyCount)
-			Ras4 = BauteilPositionXR(MyCount)
-			Ras5 = BauteilPositionYR(MyCount)
-			Ras6 = BauteilPositionZR(MyCount)
+			PositionX = BauteilPositionX(MyCount)
+			PositionY = BauteilPositionY(MyCount)
+			PositionZ = BauteilPositionZ(MyCount)
+			PositionXR = BauteilPositionXR(MyCount)
+			PositionYR = BauteilPositionYR(MyCount)
+			PositionZR = BauteilPositionZR(MyCount)
 			MyType = BauteilBuffer(MyCount)
 			VisibledBox = BauteilFlagA(MyCount)
 			If VisibledBox Then
 				Select Case MyType
 					Case 0
-						If Ras4 <> 0 Or Ras6 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionXR <> 0 Or PositionZR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 + 1 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY + 1 - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 1
-						If Ras4 <> 0 Or Ras6 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionXR <> 0 Or PositionZR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 + 0 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 0 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY + 0 - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 0 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 2
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 3
-						If Ras4 <> 0 Or Ras5 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionXR <> 0 Or PositionYR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 + 1 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ + 1 - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 4
-						If Ras4 <> 0 Or Ras5 <> 0 Or Ras6 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionXR <> 0 Or PositionYR <> 0 Or PositionZR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + ColDicke
 							MaximalBox = MaximalBox + 1
-							BauteilX1(MaximalBox) = Ras1 + 1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX + 1 - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 5
-						If Ras4 <> 0 Or Ras5 <> 0 Or Ras6 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionXR <> 0 Or PositionYR <> 0 Or PositionZR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 6
-						If Ras4 <> 0 Or Ras5 <> 0 Or Ras6 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionXR <> 0 Or PositionYR <> 0 Or PositionZR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 + 1 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ + 1 - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 7
-						If Ras4 <> 0 Or Ras5 <> 0 Or Ras6 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionXR <> 0 Or PositionYR <> 0 Or PositionZR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 + 1 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ + 1 - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
-							BauteilX1(MaximalBox) = Ras1 + 1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX + 1 - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 8
 					Case 9
 					Case 10
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 11
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 12
-						If Ras5 <> 0 Or Ras6 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionYR <> 0 Or PositionZR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 + 1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX + 1 - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 13
-						If Ras5 <> 0 Or Ras6 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionYR <> 0 Or PositionZR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
-							BauteilX1(MaximalBox) = Ras1 + 1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX + 1 - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 14
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 15
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 16
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 17
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 18
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 19
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 20
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 21
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 22
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 23
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 24
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 25
-						If Ras5 <> 0 Or Ras6 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionYR <> 0 Or PositionZR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 26
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 27
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 28
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 29
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 30
-						If Ras4 <> 0 Or Ras5 <> 0 Or Ras6 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionXR <> 0 Or PositionYR <> 0 Or PositionZR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + ColDicke
 							MaximalBox = MaximalBox + 1
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 + 1 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ + 1 - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
-							BauteilX1(MaximalBox) = Ras1 + 1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX + 1 - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 31
-						If Ras4 <> 0 Or Ras5 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionXR <> 0 Or PositionYR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 32
-						If Ras4 <> 0 Or Ras5 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionXR <> 0 Or PositionYR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + ColDicke
 							MaximalBox = MaximalBox + 1
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 + 1 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ + 1 - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 33
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 					Case 34
-						If Ras4 <> 0 Or Ras6 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionXR <> 0 Or PositionZR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 + 0.5 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY + 0.5 - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 35
-						If Ras4 <> 0 Or Ras6 <> 0 Then
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						If PositionXR <> 0 Or PositionZR <> 0 Then
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						Else
-							BauteilX1(MaximalBox) = Ras1 - ColDicke
-							BauteilY1(MaximalBox) = Ras2 - ColDicke
-							BauteilZ1(MaximalBox) = Ras3 - ColDicke
-							BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-							BauteilY2(MaximalBox) = Ras2 + 0.5 + ColDicke
-							BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+							BauteilX1(MaximalBox) = PositionX - ColDicke
+							BauteilY1(MaximalBox) = PositionY - ColDicke
+							BauteilZ1(MaximalBox) = PositionZ - ColDicke
+							BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+							BauteilY2(MaximalBox) = PositionY + 0.5 + ColDicke
+							BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 							MaximalBox = MaximalBox + 1
 						End If
 					Case 36
-						BauteilX1(MaximalBox) = Ras1 - ColDicke
-						BauteilY1(MaximalBox) = Ras2 - ColDicke
-						BauteilZ1(MaximalBox) = Ras3 - ColDicke
-						BauteilX2(MaximalBox) = Ras1 + 1 + ColDicke
-						BauteilY2(MaximalBox) = Ras2 + 1 + ColDicke
-						BauteilZ2(MaximalBox) = Ras3 + 1 + ColDicke
+						BauteilX1(MaximalBox) = PositionX - ColDicke
+						BauteilY1(MaximalBox) = PositionY - ColDicke
+						BauteilZ1(MaximalBox) = PositionZ - ColDicke
+						BauteilX2(MaximalBox) = PositionX + 1 + ColDicke
+						BauteilY2(MaximalBox) = PositionY + 1 + ColDicke
+						BauteilZ2(MaximalBox) = PositionZ + 1 + ColDicke
 						MaximalBox = MaximalBox + 1
 				End Select
 			End If
@@ -828,8 +820,7 @@ Public Class cUserDefault
 	End Function
 	' .......................................................................................
 	Public Function GetLevOffset(ByVal X As Byte, ByVal Z As Byte, ByVal Y As Byte) As Object
-		Dim TempPos As Integer = X * 1 + Z * 8 + Y * 64
-		GetLevOffset = TempPos
+		GetLevOffset = X + Z * 8 + Y * 64
 	End Function
 	' .......................................................................................
 	Private Sub InitPosition()
@@ -878,32 +869,32 @@ Public Class cUserDefault
 		MaximalBox = 0
 	End Sub
 	Public Sub DrawLev()
-        Dim BlikkCogs As Boolean
+        Dim BlinkCogs As Boolean
 		Dim MyCount As Integer
 		Dim MyType As Integer = 0
 		Dim MyText As Integer
-		Dim Ras1 As Single
-		Dim Ras2 As Single
-		Dim Ras3 As Single
-		Dim Ras4 As Integer
-		Dim Ras5 As Integer
-		Dim Ras6 As Integer
+		Dim PositionX As Single
+		Dim PositionY As Single
+		Dim PositionZ As Single
+		Dim PositionXR As Integer
+		Dim PositionYR As Integer
+		Dim PositionZR As Integer
 		For MyCount = 0 To 255
-			Ras1 = BauteilPositionX(MyCount)
-			Ras2 = BauteilPositionY(MyCount)
-			Ras3 = BauteilPositionZ(MyCount)
-			BlikkCogs = BauteilFlagB(MyCount)
+			PositionX = BauteilPositionX(MyCount)
+			PositionY = BauteilPositionY(MyCount)
+			PositionZ = BauteilPositionZ(MyCount)
+			BlinkCogs = BauteilFlagB(MyCount)
 			MyType = BauteilBuffer(MyCount)
 			MyText = BauteilTextur(MyCount)
-			Ras4 = BauteilPositionXR(MyCount)
-			Ras5 = BauteilPositionYR(MyCount)
-			Ras6 = BauteilPositionZR(MyCount)
-            If Not BlikkCogs Then
+			PositionXR = BauteilPositionXR(MyCount)
+			PositionYR = BauteilPositionYR(MyCount)
+			PositionZR = BauteilPositionZR(MyCount)
+            If Not BlinkCogs Then
 				MYMK3D.SetzeMaterial(0)
             Else
                 MYMK3D.SetzeMaterial(1)
             End If
-			DrawObjecktTemp(MyType, Ras1, Ras2, Ras3, Ras4, Ras5, Ras6, MyText)
+			DrawObjecktTemp(MyType, PositionX, PositionY, PositionZ, PositionXR, PositionYR, PositionZR, MyText)
 			MYMK3D.SetzeMaterial(0)
 		Next
 	End Sub
