@@ -11,7 +11,7 @@ Public Class FastVGAAnimation
     ''' </summary>
     Const ObjektMax As Byte = 255
     Private Structure ObjektType
-        Public Visiblend As Boolean
+        Public Visibled As Boolean
         Public Enabled As Boolean
         Public Pause As Byte
         Public PauseI As Byte
@@ -103,7 +103,7 @@ Public Class FastVGAAnimation
     ''' </summary>
     Public Sub SetzeObjekt(ByVal X As Integer, ByVal Y As Integer, ByVal SXP As Integer, ByVal SYP As Integer, ByVal Richtung As Byte, ByVal Breite As Integer, ByVal Höhe As Integer, ByVal ObjektNummer As Byte) 
         Objekt(ObjektNummer).Enabled = True
-        Objekt(ObjektNummer).Visiblend = True
+        Objekt(ObjektNummer).Visibled = True
         Objekt(ObjektNummer).X = X
         Objekt(ObjektNummer).Y = Y
         Objekt(ObjektNummer).XSP = SXP
@@ -197,17 +197,7 @@ Public Class FastVGAAnimation
         Else
             AnimationN(ObjektNummer)
         End If
-        If Objekt(ObjektNummer).Visiblend = False Then Exit Sub
-
-        Dim SX As Integer
-        Dim SY As Integer
-        Dim BX As Integer
-        Dim BH As Integer
-        
-        SX = ObjektBildX(Objekt(ObjektNummer).AnimI)
-        SY = ObjektBildY(Objekt(ObjektNummer).AnimI)
-        BX = ObjektBildBreite(Objekt(ObjektNummer).AnimI)
-        BH = ObjektBildHöhe(Objekt(ObjektNummer).AnimI)
+        If Objekt(ObjektNummer).Visibled = False Then Exit Sub
 
         MYFASTVGA.KopiereSprite(Objekt(ObjektNummer).AnimI, Objekt(ObjektNummer).X, Objekt(ObjektNummer).Y, DualPlayField, Shadow)
     End Sub
@@ -217,7 +207,7 @@ Public Class FastVGAAnimation
     End Sub
 
     Public Sub SetzeVisibled(ByVal Wert As Boolean, ByVal ObjektNummer As Byte)
-        Objekt(ObjektNummer).Visiblend = Wert
+        Objekt(ObjektNummer).Visibled = Wert
     End Sub
 
     Public Sub SetzeEnabled(ByVal Wert As Boolean, ByVal ObjektNummer As Byte)
@@ -229,7 +219,7 @@ Public Class FastVGAAnimation
     End Function
 
     Public Function LeseVisibled(ByVal ObjektNummer As Byte) As Boolean
-        Return Objekt(ObjektNummer).Visiblend
+        Return Objekt(ObjektNummer).Visibled
     End Function
 
     Public Function LeseEnabled(ByVal ObjektNummer As Byte) As Boolean
