@@ -55,7 +55,7 @@ Public Class DIRECTX3DFORM
         If e.Button = MouseButtons.Middle Then MausB = 3
     End Sub
 
-    Private Sub DIRECT3DFORM_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
+    Private Sub DIRECTX3DFORM_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
         MausX = e.X
         MausY = e.Y
         If e.Button = MouseButtons.Left Then MausB = 1

@@ -31,7 +31,7 @@ Public Class MKANIM
 	Private DieJetzigeZeit As Byte
 	Private DieMaxiZeit As Byte
 	Private IstBildZähler As Byte
-	Private Indefezierrer As String
+	Private Identifizierer As String
 	''' <summary>
 	''' Declared with upper bound 16, so each array has 17 slots, banks 0 to 16.
 	''' </summary>
@@ -114,7 +114,7 @@ Public Class MKANIM
 		XSpeed = XGeschwindigkeit
 		YSpeed = YGeschwindigkeit
 		Richtung = InDieRichtung
-		Indefezierrer = Info
+		Identifizierer = Info
         ExestiertDasObject = True
 	End Sub
 	
@@ -125,7 +125,6 @@ Public Class MKANIM
 		ErmittleXPosition = XPot
 	End Function
 	
-	'UPGRADE_NOTE: ErmittleYPosition wurde aktualisiert. Klicken Sie hier für weitere Informationen: 'ms-help://MS.VSCC/commoner/redir/redirect.htm?keyword="97BFE3BF-5E96-4B1F-8955-8B09A64D4F00"'
 	Public Function ErmittleYPosition() As Integer ' ok
 		'##########################################################################
 		' Wert uebergabe
@@ -382,7 +381,7 @@ Public Class MKANIM
 		'###############################################################################################
 		'ErmittleInfo wird übergeben
 		'###############################################################################################
-		ErmittleInfo = Indefezierrer
+		ErmittleInfo = Identifizierer
 	End Function
 	
 	Public Sub SetzeRichtung(ByVal NeueRichtung As Byte) ' ok

@@ -20,55 +20,51 @@ Public Class MKMUSIK
     Private Const MCIERR_PARAM_OVERFLOW = (MCIERR_BASE + 12)
     Private Const MCIERR_PARSER_INTERNAL = (MCIERR_BASE + 15)
     Private Const MCIERR_UNRECOGNIZED_KEYWORD = (MCIERR_BASE + 3)
-    ''' <summary>
-    ''' In MsgBox, 48 shows the exclamation icon.
-    ''' </summary>
-    Private Const vbCritical = 48
     Private F As Integer
     Private MIDIBuffer As String
     ''' <summary>
     ''' The ANSI entry point takes the command text as ANSI. It returns 0 on success and an MCI
     ''' error code otherwise.
     ''' </summary>
-    Private Declare Function mciSendString Lib "winmm.dll" Alias "mciSendStringA" (ByVal lpstrCommand As String, ByVal lpstrReturnString As String, ByVal ByvaluReturnLength As Integer, ByVal hwndCallback As Integer) As Integer
+    Private Declare Function mciSendString Lib "winmm.dll" Alias "mciSendStringA" (ByVal lpstrCommand As String, ByVal lpstrReturnString As String, ByVal uReturnLength As Integer, ByVal hwndCallback As Integer) As Integer
 
     Private Sub MCIErrorStatus(ByVal Fehler As Integer)
         Select Case Fehler
             Case MCIERR_BAD_CONSTANT
-                MsgBox("MCIERR_BAD_CONSTANT", vbCritical, "System-Fehler")
+                MsgBox("MCIERR_BAD_CONSTANT", vbExclamation, "System-Fehler")
             Case MCIERR_BAD_INTEGER
-                MsgBox("MCIERR_BAD_INTEGER", vbCritical, _
+                MsgBox("MCIERR_BAD_INTEGER", vbExclamation, _
                     "System-Fehler")
             Case MCIERR_DUPLICATE_FLAGS
-                MsgBox("MCIERR_DUPLICATE_FLAGS", vbCritical, _
+                MsgBox("MCIERR_DUPLICATE_FLAGS", vbExclamation, _
                     "System-Fehler")
             Case MCIERR_MISSING_COMMAND_STRING
                 MsgBox("MCIERR_MISSING_COMMAND_STRING", _
-                    vbCritical, "System-Fehler")
+                    vbExclamation, "System-Fehler")
             Case MCIERR_MISSING_DEVICE_NAME
                 MsgBox("MCIERR_MISSING_DEVICE_NAME", _
-                    vbCritical, "System-Fehler")
+                    vbExclamation, "System-Fehler")
             Case MCIERR_MISSING_STRING_ARGUMENT
                 MsgBox("MCIERR_MISSING_STRING_ARGUMENT", _
-                    vbCritical, "System-Fehler")
+                    vbExclamation, "System-Fehler")
             Case MCIERR_NEW_REQUIRES_ALIAS
-                MsgBox("MCIERR_NEW_REQUIRES_ALIAS", vbCritical, _
+                MsgBox("MCIERR_NEW_REQUIRES_ALIAS", vbExclamation, _
                     "System-Fehler")
             Case MCIERR_NO_CLOSING_QUOTE
-                MsgBox("MCIERR_NO_CLOSING_QUOTE", vbCritical, _
+                MsgBox("MCIERR_NO_CLOSING_QUOTE", vbExclamation, _
                     "System-Fehler")
             Case MCIERR_NOTIFY_ON_AUTO_OPEN
                 MsgBox("MCIERR_NOTIFY_ON_AUTO_OPEN", _
-                    vbCritical, "System-Fehler")
+                    vbExclamation, "System-Fehler")
             Case MCIERR_PARAM_OVERFLOW
-                MsgBox("MCIERR_PARAM_OVERFLOW", vbCritical, _
+                MsgBox("MCIERR_PARAM_OVERFLOW", vbExclamation, _
                     "System-Fehler")
             Case MCIERR_PARSER_INTERNAL
-                MsgBox("MCIERR_PARSER_INTERNAL", vbCritical, _
+                MsgBox("MCIERR_PARSER_INTERNAL", vbExclamation, _
                     "System-Fehler")
             Case MCIERR_UNRECOGNIZED_KEYWORD
                 MsgBox("MCIERR_UNRECOGNIZED_KEYWORD", _
-                    vbCritical, "System-Fehler")
+                    vbExclamation, "System-Fehler")
         End Select
     End Sub
 
