@@ -124,17 +124,17 @@ Public Class MKDRAW
         Dim XPos As Integer = 0
         Dim YPos As Integer = 0
         Dim MyRectangle As New System.Drawing.Rectangle
-        Dim XFarbe As Integer = X
-        Dim YFarbe As Integer = Y
+        Dim VonX As Integer = X
+        Dim VonY As Integer = Y
         ' With the default 640 by 400 playfield the largest offset is 320 by 200, so the window
         ' always stays inside the playfield.
-        If XFarbe > PlayFieldBreite - SchirmBreite Then XFarbe = SchirmBreite
-        If XFarbe < 0 Then XFarbe = 0
-        If YFarbe > PlayFieldHöhe - SchirmHöhe Then YFarbe = SchirmHöhe
-        If YFarbe < 0 Then YFarbe = 0
+        If VonX > PlayFieldBreite - SchirmBreite Then VonX = SchirmBreite
+        If VonX < 0 Then VonX = 0
+        If VonY > PlayFieldHöhe - SchirmHöhe Then VonY = SchirmHöhe
+        If VonY < 0 Then VonY = 0
         With MyRectangle
-            .X = XFarbe
-            .Y = YFarbe
+            .X = VonX
+            .Y = VonY
             .Width = SchirmBreite
             .Height = SchirmHöhe
         End With
@@ -148,40 +148,40 @@ Public Class MKDRAW
         If AnX < 0 Then AnX = 0
         If AnY > PlayFieldHöhe - Höhe Then AnY = PlayFieldHöhe - Höhe
         If AnY < 0 Then AnY = 0
-        Dim MyZiel As New System.Drawing.Rectangle
-        With MyZiel
+        Dim MyQuelle As New System.Drawing.Rectangle
+        With MyQuelle
             .X = VonX
             .Y = VonY
             .Width = Breite
             .Height = Höhe
         End With
-        If Not Transparent Then MyPlayFieldSurface.DrawFast(AnX, AnY, MySurface(Nummer), MyZiel, Microsoft.DirectX.DirectDraw.DrawFastFlags.Wait) Else MyPlayFieldSurface.DrawFast(AnX, AnY, MySurface(Nummer), MyZiel, Microsoft.DirectX.DirectDraw.DrawFastFlags.Wait Or Microsoft.DirectX.DirectDraw.DrawFastFlags.SourceColorKey)
-        MyZiel = Nothing
+        If Not Transparent Then MyPlayFieldSurface.DrawFast(AnX, AnY, MySurface(Nummer), MyQuelle, Microsoft.DirectX.DirectDraw.DrawFastFlags.Wait) Else MyPlayFieldSurface.DrawFast(AnX, AnY, MySurface(Nummer), MyQuelle, Microsoft.DirectX.DirectDraw.DrawFastFlags.Wait Or Microsoft.DirectX.DirectDraw.DrawFastFlags.SourceColorKey)
+        MyQuelle = Nothing
     End Sub
     Public Sub KopierePlayFieldStrechBild(ByVal Nummer As Byte, ByVal AnX As Integer, ByVal AnY As Integer, ByVal AnBreite As Integer, ByVal AnHöhe As Integer, ByVal VonX As Integer, ByVal VonY As Integer, ByVal VonBreite As Integer, ByVal VonHöhe As Integer, ByVal Transparent As Boolean)
         If AnX > PlayFieldBreite - AnBreite Then AnX = PlayFieldBreite - AnBreite
         If AnX < 0 Then AnX = 0
         If AnY > PlayFieldHöhe - AnHöhe Then AnY = PlayFieldHöhe - AnHöhe
         If AnY < 0 Then AnY = 0
-        Dim MyQuelle As New System.Drawing.Rectangle
         Dim MyZiel As New System.Drawing.Rectangle
+        Dim MyQuelle As New System.Drawing.Rectangle
         ' The clamped An rectangle is where the image is drawn, and the Von rectangle is the part
         ' of image Nummer that is stretched into it.
-        With MyQuelle
+        With MyZiel
             .X = AnX
             .Y = AnY
             .Width = AnBreite
             .Height = AnHöhe
         End With
-        With MyZiel
+        With MyQuelle
             .X = VonX
             .Y = VonY
             .Width = VonBreite
             .Height = VonHöhe
         End With
-        If Not Transparent Then MyPlayFieldSurface.Draw(MyQuelle, MySurface(Nummer), MyZiel, Microsoft.DirectX.DirectDraw.DrawFlags.Wait) Else MyPlayFieldSurface.Draw(MyQuelle, MySurface(Nummer), MyZiel, Microsoft.DirectX.DirectDraw.DrawFlags.KeySource)
-        MyZiel = Nothing
+        If Not Transparent Then MyPlayFieldSurface.Draw(MyZiel, MySurface(Nummer), MyQuelle, Microsoft.DirectX.DirectDraw.DrawFlags.Wait) Else MyPlayFieldSurface.Draw(MyZiel, MySurface(Nummer), MyQuelle, Microsoft.DirectX.DirectDraw.DrawFlags.KeySource)
         MyQuelle = Nothing
+        MyZiel = Nothing
     End Sub
 
     ''' <summary>
@@ -219,38 +219,38 @@ Public Class MKDRAW
         If AnX < 0 Then AnX = 0
         If AnY > SchirmHöhe - Höhe Then AnY = SchirmHöhe - Höhe
         If AnY < 0 Then AnY = 0
-        Dim MyZiel As New System.Drawing.Rectangle
-        With MyZiel
+        Dim MyQuelle As New System.Drawing.Rectangle
+        With MyQuelle
             .X = VonX
             .Y = VonY
             .Width = Breite
             .Height = Höhe
         End With
-        If Not Transparent Then MyBackBuffer.DrawFast(AnX, AnY, MySurface(Nummer), MyZiel, Microsoft.DirectX.DirectDraw.DrawFastFlags.Wait) Else MyBackBuffer.DrawFast(AnX, AnY, MySurface(Nummer), MyZiel, Microsoft.DirectX.DirectDraw.DrawFastFlags.Wait Or Microsoft.DirectX.DirectDraw.DrawFastFlags.SourceColorKey)
-        MyZiel = Nothing
+        If Not Transparent Then MyBackBuffer.DrawFast(AnX, AnY, MySurface(Nummer), MyQuelle, Microsoft.DirectX.DirectDraw.DrawFastFlags.Wait) Else MyBackBuffer.DrawFast(AnX, AnY, MySurface(Nummer), MyQuelle, Microsoft.DirectX.DirectDraw.DrawFastFlags.Wait Or Microsoft.DirectX.DirectDraw.DrawFastFlags.SourceColorKey)
+        MyQuelle = Nothing
     End Sub
     Public Sub KopiereStrechBild(ByVal Nummer As Byte, ByVal AnX As Integer, ByVal AnY As Integer, ByVal AnBreite As Integer, ByVal AnHöhe As Integer, ByVal VonX As Integer, ByVal VonY As Integer, ByVal VonBreite As Integer, ByVal VonHöhe As Integer, ByVal Transparent As Boolean)
         If AnX > SchirmBreite - AnBreite Then AnX = SchirmBreite - AnBreite
         If AnX < 0 Then AnX = 0
         If AnY > SchirmHöhe - AnHöhe Then AnY = SchirmHöhe - AnHöhe
         If AnY < 0 Then AnY = 0
-        Dim MyQuelle As New System.Drawing.Rectangle
         Dim MyZiel As New System.Drawing.Rectangle
-        With MyQuelle
+        Dim MyQuelle As New System.Drawing.Rectangle
+        With MyZiel
             .X = AnX
             .Y = AnY
             .Width = AnBreite
             .Height = AnHöhe
         End With
-        With MyZiel
+        With MyQuelle
             .X = VonX
             .Y = VonY
             .Width = VonBreite
             .Height = VonHöhe
         End With
-        If Not Transparent Then MyBackBuffer.Draw(MyQuelle, MySurface(Nummer), MyZiel, Microsoft.DirectX.DirectDraw.DrawFlags.Wait) Else MyBackBuffer.Draw(MyQuelle, MySurface(Nummer), MyZiel, Microsoft.DirectX.DirectDraw.DrawFlags.KeySource)
-        MyZiel = Nothing
+        If Not Transparent Then MyBackBuffer.Draw(MyZiel, MySurface(Nummer), MyQuelle, Microsoft.DirectX.DirectDraw.DrawFlags.Wait) Else MyBackBuffer.Draw(MyZiel, MySurface(Nummer), MyQuelle, Microsoft.DirectX.DirectDraw.DrawFlags.KeySource)
         MyQuelle = Nothing
+        MyZiel = Nothing
     End Sub
     Private Function ProgrammMinimiert() As Boolean
         Dim MyResult As Boolean = False
