@@ -170,7 +170,7 @@ Partial Public Class cMKMULTI
 
   Public Function VertexStrahlCollisionCam(ByVal ThePosition As Microsoft.DirectX.Vector3, ByVal TheView As Microsoft.DirectX.Vector3, ByVal NummerVertexBuffer As Byte, ByVal AnzahlPolygone As Integer) As Boolean
     Dim backX As Single, backY As Single, backZ As Single
-    Dim backDreher As Integer, backDroher As Integer
+    Dim backRotatedX As Integer, backRotatedY As Integer
     Dim Int As Integer
     Dim Collision As Boolean
     Dim Kollision As Boolean
@@ -184,8 +184,8 @@ Partial Public Class cMKMULTI
     backX = ViewPositionX
     backY = ViewPositionY
     backZ = ViewPositionZ
-    backDreher = dreher
-    backDroher = droher
+    backRotatedX = mRotatedX
+    backRotatedY = mRotatedY
     Dim B() As CustomVertex.PositionNormalTextured
     '-Vertex lesen
     B = CType(VertexBuffer(NummerVertexBuffer).Lock(0, LockFlags.ReadOnly), CustomVertex.PositionNormalTextured())
@@ -212,10 +212,10 @@ Partial Public Class cMKMULTI
           End If
         End If
       End If
-      ' Besides TheView, seven more rays are cast from ThePosition. Three keep dreher as RollX and
-      ' set RollY to 0, 180 and 90. Four keep droher as RollY and set RollX to 0, 90, 180 and 270.
+      ' Besides TheView, seven more rays are cast from ThePosition. Three keep mRotatedX as RollX and
+      ' set RollY to 0, 180 and 90. Four keep mRotatedY as RollY and set RollX to 0, 90, 180 and 270.
       ' Each call overwrites ViewPositionX/Y/Z, which is why they were saved above.
-      SetzeBetrachterView(dreher, 0)
+      SetzeBetrachterView(mRotatedX, 0)
       Collision = Geometry.IntersectTri(Punkt1.GetPosition, Punkt2.GetPosition, Punkt3.GetPosition, ThePosition, New Vector3(ViewPositionX, ViewPositionY, ViewPositionZ), Info(Int))
       If Collision = True Then
         If Info(Int).U * 100 > 0 Then
@@ -228,7 +228,7 @@ Partial Public Class cMKMULTI
           End If
         End If
       End If
-      SetzeBetrachterView(dreher, 180)
+      SetzeBetrachterView(mRotatedX, 180)
       Collision = Geometry.IntersectTri(Punkt1.GetPosition, Punkt2.GetPosition, Punkt3.GetPosition, ThePosition, New Vector3(ViewPositionX, ViewPositionY, ViewPositionZ), Info(Int))
       If Collision = True Then
         If Info(Int).U * 100 > 0 Then
@@ -241,7 +241,7 @@ Partial Public Class cMKMULTI
           End If
         End If
       End If
-      SetzeBetrachterView(dreher, 90)
+      SetzeBetrachterView(mRotatedX, 90)
       Collision = Geometry.IntersectTri(Punkt1.GetPosition, Punkt2.GetPosition, Punkt3.GetPosition, ThePosition, New Vector3(ViewPositionX, ViewPositionY, ViewPositionZ), Info(Int))
       If Collision = True Then
         If Info(Int).U * 100 > 0 Then
@@ -254,7 +254,7 @@ Partial Public Class cMKMULTI
           End If
         End If
       End If
-      SetzeBetrachterView(0, droher)
+      SetzeBetrachterView(0, mRotatedY)
       Collision = Geometry.IntersectTri(Punkt1.GetPosition, Punkt2.GetPosition, Punkt3.GetPosition, ThePosition, New Vector3(ViewPositionX, ViewPositionY, ViewPositionZ), Info(Int))
       If Collision = True Then
         If Info(Int).U * 100 > 0 Then
@@ -267,7 +267,7 @@ Partial Public Class cMKMULTI
           End If
         End If
       End If
-      SetzeBetrachterView(90, droher)
+      SetzeBetrachterView(90, mRotatedY)
       Collision = Geometry.IntersectTri(Punkt1.GetPosition, Punkt2.GetPosition, Punkt3.GetPosition, ThePosition, New Vector3(ViewPositionX, ViewPositionY, ViewPositionZ), Info(Int))
       If Collision = True Then
         If Info(Int).U * 100 > 0 Then
@@ -280,7 +280,7 @@ Partial Public Class cMKMULTI
           End If
         End If
       End If
-      SetzeBetrachterView(180, droher)
+      SetzeBetrachterView(180, mRotatedY)
       Collision = Geometry.IntersectTri(Punkt1.GetPosition, Punkt2.GetPosition, Punkt3.GetPosition, ThePosition, New Vector3(ViewPositionX, ViewPositionY, ViewPositionZ), Info(Int))
       If Collision = True Then
         If Info(Int).U * 100 > 0 Then
@@ -293,7 +293,7 @@ Partial Public Class cMKMULTI
           End If
         End If
       End If
-      SetzeBetrachterView(270, droher)
+      SetzeBetrachterView(270, mRotatedY)
       Collision = Geometry.IntersectTri(Punkt1.GetPosition, Punkt2.GetPosition, Punkt3.GetPosition, ThePosition, New Vector3(ViewPositionX, ViewPositionY, ViewPositionZ), Info(Int))
       If Collision = True Then
         If Info(Int).U * 100 > 0 Then
@@ -306,15 +306,15 @@ Partial Public Class cMKMULTI
           End If
         End If
       End If
-      ' After every triangle the saved values are put back and then recomputed from dreher and
-      ' droher. On return, ViewPositionX/Y/Z therefore equal what SetzeBetrachterView(dreher,
-      ' droher) gives, not necessarily what they held before the call.
+      ' After every triangle the saved values are put back and then recomputed from mRotatedX and
+      ' mRotatedY. On return, ViewPositionX/Y/Z therefore equal what SetzeBetrachterView(mRotatedX,
+      ' mRotatedY) gives, not necessarily what they held before the call.
       ViewPositionX = backX
       ViewPositionY = backY
       ViewPositionZ = backZ
-      dreher = backDreher
-      droher = backDroher
-      SetzeBetrachterView(dreher, droher)
+      mRotatedX = backRotatedX
+      mRotatedY = backRotatedY
+      SetzeBetrachterView(mRotatedX, mRotatedY)
       FaceS = FaceS + 3
     Next Int
     VertexBuffer(NummerVertexBuffer).Unlock()
@@ -692,10 +692,10 @@ Partial Public Class cMKMULTI
   ''' </summary>
   Public Property camRotatedX() As Short
     Get
-      Return dreher
+      Return mRotatedX
     End Get
     Set(ByVal Value As Short)
-      dreher = Value
+      mRotatedX = Value
     End Set
   End Property
 
@@ -704,10 +704,10 @@ Partial Public Class cMKMULTI
   ''' </summary>
   Public Property camRotatedY() As Short
     Get
-      Return droher
+      Return mRotatedY
     End Get
     Set(ByVal Value As Short)
-      droher = Value
+      mRotatedY = Value
     End Set
   End Property
 

@@ -21,7 +21,7 @@ Partial Public Class cMKMULTI
         TheSprite = New Sprite(MYDEVICE)
         MYDEVICE.RenderState.ZBufferEnable = True
         MYDEVICE.SetTransform(TransformType.Projection, Matrix.PerspectiveFovLH(CSng(Math.PI / 4), mSchirmBreite / mSchirmHöhe, 0.1F, 1000.0F))
-        SetzeViewCam(dreher, droher)
+        SetzeViewCam(mRotatedX, mRotatedY)
         BerechneCam()
 
         MYDEVICE.RenderState.Lighting = True

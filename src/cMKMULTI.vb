@@ -15,8 +15,8 @@ Partial Public Class cMKMULTI
     Private PMAT As Matrix
     Private DMAT As Matrix
 
-    Private dreher As Short
-    Private droher As Short
+    Private mRotatedX As Short
+    Private mRotatedY As Short
 
     Private WeltPositionX, WeltPositionY, WeltPositionZ As Single
     Private ViewPositionX, ViewPositionY, ViewPositionZ As Single
@@ -44,32 +44,32 @@ Partial Public Class cMKMULTI
     Public Sub SchaueCam(ByVal SpeedM As Single, ByVal SpeedR As Short)
 
         If Taste(100) Or Taste(37) Then
-            dreher = dreher + SpeedR
+            mRotatedX = mRotatedX + SpeedR
             ' Yaw wraps so the value stays between SpeedR and 360. With SpeedR 5, a value of 360
             ' after the step exceeds 355 and becomes 5.
-            If dreher > 360 - SpeedR Then dreher = SpeedR
+            If mRotatedX > 360 - SpeedR Then mRotatedX = SpeedR
         End If
         If Taste(102) Or Taste(39) Then
-            dreher = dreher - SpeedR
+            mRotatedX = mRotatedX - SpeedR
             ' The mirror wrap: dropping below SpeedR jumps to 360.
-            If dreher < SpeedR Then dreher = 360
+            If mRotatedX < SpeedR Then mRotatedX = 360
         End If
 
-        If Taste(103) Or Taste(33) Then If droher > 0 Then droher = droher - SpeedR
-        If Taste(97) Or Taste(34) Then If droher < 180 Then droher = droher + SpeedR
+        If Taste(103) Or Taste(33) Then If mRotatedY > 0 Then mRotatedY = mRotatedY - SpeedR
+        If Taste(97) Or Taste(34) Then If mRotatedY < 180 Then mRotatedY = mRotatedY + SpeedR
         ' 90 levels the view, because the cosine in SetzeViewCam makes the vertical offset almost
         ' zero there.
-        If Taste(101) Or Taste(67) Then droher = 90
+        If Taste(101) Or Taste(67) Then mRotatedY = 90
 
-        ' The view is set before the moves below, and both use the same dreher, so walking follows
+        ' The view is set before the moves below, and both use the same mRotatedX, so walking follows
         ' the horizontal view direction.
-        SetzeViewCam(dreher, droher)
+        SetzeViewCam(mRotatedX, mRotatedY)
 
         If Taste(105) Or Taste(65) Then SpielerHoch(SpeedM)
         If Taste(99) Or Taste(89) Then SpielerRunter(SpeedM)
 
-        If Taste(104) Or Taste(38) Then SpielerVorwärts(dreher, SpeedM)
-        If Taste(98) Or Taste(40) Then SpielerRückwärts(dreher, SpeedM)
+        If Taste(104) Or Taste(38) Then SpielerVorwärts(mRotatedX, SpeedM)
+        If Taste(98) Or Taste(40) Then SpielerRückwärts(mRotatedX, SpeedM)
 
     End Sub
     Public Sub BerechneCam()
@@ -214,9 +214,9 @@ Partial Public Class cMKMULTI
         ' is not erased, and before BeginScene so geometry drawn in the scene covers it. Errors
         ' from here on are ignored.
         MYDEVICE.Clear(ClearFlags.Target Or ClearFlags.ZBuffer, Color.Black, 1.0F, 0)
-        ' dreher and droher are passed as the sky offsets, so the backdrop scrolls with yaw and
+        ' mRotatedX and mRotatedY are passed as the sky offsets, so the backdrop scrolls with yaw and
         ' pitch.
-        If TheMode = True Then MaleSky(dreher, droher)
+        If TheMode = True Then MaleSky(mRotatedX, mRotatedY)
         MYDEVICE.BeginScene()
     End Sub
     Public Sub EndeSynchronisation(ByVal [TheFrame] As FRAMES)
