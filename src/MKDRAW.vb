@@ -269,14 +269,12 @@ Public Class MKDRAW
         ProgrammMinimiert = MyResult
     End Function
     Private Function ExModeActive() As Boolean
-        Dim MyResult As Boolean = MyDevice.TestCooperativeLevel()
-        ExModeActive = MyResult
+        ExModeActive = MyDevice.TestCooperativeLevel()
     End Function
     Private Function Zeitmessung() As Integer
         ' GetTickCount counts milliseconds, so dividing by 10 gives 10 ms units. The FRAMES values
         ' are counted in these units.
-        Dim MyResult As Integer = GetTickCount / 10
-        Zeitmessung = MyResult
+        Zeitmessung = GetTickCount / 10
     End Function
     Private Sub ZeitmessungStart()
         MessungStart = Zeitmessung()

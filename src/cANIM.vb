@@ -886,9 +886,7 @@ Public Class cANIM
         End If
         If Asci = 8 Then
             If Len(FontBackup) > 0 Then
-                Dim TeBuff As String
-                TeBuff = Left(FontBackup, Len(FontBackup) - 1)
-                FontBackup = TeBuff
+                FontBackup = Left(FontBackup, Len(FontBackup) - 1)
             End If
         End If
         Asci = 0

@@ -45,9 +45,6 @@ Partial Public Class cMKMULTI
     Dim VertexOut As New CustomVertex.PositionNormalTextured
     VertexOut = VertexIn
 
-    Dim Temp As New CustomVertex.PositionNormalTextured
-    Temp = VertexIn
-
     ' RMAT, PMAT and DMAT are class fields. They are reset here on every call, so nothing from an
     ' earlier rotation carries over.
     RMAT = Matrix.Identity
@@ -78,12 +75,9 @@ Partial Public Class cMKMULTI
     DMAT = Matrix.Multiply(PMAT, RMAT)
 
     ' The rotated position is the translation row of the product.
-    Temp.X = DMAT.M41
-    Temp.Y = DMAT.M42
-    Temp.Z = DMAT.M43
-
-    VertexOut = Temp
-    Temp = Nothing
+    VertexOut.X = DMAT.M41
+    VertexOut.Y = DMAT.M42
+    VertexOut.Z = DMAT.M43
 
     Return VertexOut
   End Function

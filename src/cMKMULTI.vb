@@ -137,11 +137,9 @@ Partial Public Class cMKMULTI
     ''' </summary>
     Private Function DreheVertex(ByVal MODE As ROTATEMODE, ByVal Mittelpunkt As D3DVECTOR, ByVal Winkel As Integer, ByVal VertexIn As D3DVERTEX) As D3DVERTEX
 
-        Dim HilfsVertexA As D3DVERTEX
-        Dim HilfsVertexB As D3DVERTEX
+        Dim HilfsVertex As D3DVERTEX
 
-        HilfsVertexA = VertexIn
-        HilfsVertexB = VertexIn
+        HilfsVertex = VertexIn
 
         RMAT = Matrix.Identity
         PMAT = Matrix.Identity
@@ -166,14 +164,11 @@ Partial Public Class cMKMULTI
 
         ' Only the position is replaced. All other fields of the vertex are copied from VertexIn
         ' unchanged.
-        HilfsVertexB.X = DMAT.M41
-        HilfsVertexB.Y = DMAT.M42
-        HilfsVertexB.Z = DMAT.M43
+        HilfsVertex.X = DMAT.M41
+        HilfsVertex.Y = DMAT.M42
+        HilfsVertex.Z = DMAT.M43
 
-        HilfsVertexA = HilfsVertexB
-        HilfsVertexB = Nothing
-
-        Return HilfsVertexA
+        Return HilfsVertex
 
     End Function
     Public Sub DreheVertexBuffer(ByVal Mittelpunkt As D3DVECTOR, ByVal WinkelX As Integer, ByVal WinkelY As Integer, ByVal WinkelZ As Integer, ByVal Anzahl As Integer, ByRef ArrayBuffer() As mModul.D3DVERTEX)
@@ -679,9 +674,8 @@ Partial Public Class cMKMULTI
         ' Asci 0 means no key and 8 is backspace. Other codes are appended only while the text is
         ' shorter than MaxiMal.
         If Len(FontBackup) < MaxiMal Then If Asci <> 0 Then If Asci <> 8 Then FontBackup = FontBackup & Chr(Asci)
-        Dim TextNeu As String
         ' Backspace on empty text does nothing.
-        If Asci = 8 Then If Len(FontBackup) > 0 Then TextNeu = Left(FontBackup, Len(FontBackup) - 1) : FontBackup = TextNeu
+        If Asci = 8 Then If Len(FontBackup) > 0 Then FontBackup = Left(FontBackup, Len(FontBackup) - 1)
         Asci = 0
         TextAusgabe(X, Y, FontBackup, Center)
         Return FontBackup
